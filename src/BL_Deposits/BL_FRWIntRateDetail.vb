@@ -1,0 +1,229 @@
+Imports System.Data
+Namespace BL_DEPOSITS
+''' <summary>
+''' Validates an interest-rate slab setup for a funded-loan reference before it is saved. The record
+''' is keyed on borrower and claim number as well. Set ScrXmlSchema and ScrXmlCaption first.
+''' </summary>
+Public Class BL_FRWIntRateDetail
+    Private IntResult As Integer
+    Private StrRet(2) As String
+    Private StrLclRet(2) As String
+    Private dsOM As DataSet
+    Private colParam As Collection
+    Private ColnEntVar() As Collection
+    Private objXMLMsg As New WELNONOFRW.FRW.TTXMLMessage.clsXMLMessage
+    Private strerrmsg As String
+    Private _ScrXmlSchema As String
+    Private _ScrXmlCaption As String
+    Private strretval As String
+    Private StrMsgParam As String
+    Private strerrmsg1 As String
+    Private str As String
+    Private strusrid As String
+    Private strCrtdDt As String
+    Private struniqueid As String
+    Private strMnuID As String
+    Private objxml As New WELNONOFRW.FRW.TTXMLMessage.clsXMLMessage
+    Private objWELNONOGEN As New WELNONO.WELNONOGEN.clsWELNONOGEN
+    Private objthedll As New WELNONOFRW.FRW.TTDeveloper.StrManip
+    Private objdal As New WELNONO.DAL_DEPOSITS.DAL_FRWIntRateDetl
+    ''' <summary>
+    ''' Returns the status in element 0 ("-1", "1" or "0") and the accumulated messages in element
+    ''' 1. The result lives in fields, so StrLclRet carries over between calls on one instance.
+    ''' </summary>
+    Public Function FnRecValdtn(ByVal strunqid As String, ByVal XMLmsg As String) As String()
+        Try
+            IntResult = -1
+            StrLclRet(0) = "-1"
+            strretval = "-1"
+            Dim que As Integer
+            dsOM = New DataSet
+            objXMLMsg.FuncGetXMLString(XMLmsg, ColnEntVar, dsOM, strerrmsg, _ScrXmlSchema)
+
+            Dim PrdID As Object
+            Dim BorrwID As Object
+            Dim ClaimNo As Object
+            Dim CyID As Object
+            Dim IRtype As Object
+            Dim EffDt As Object
+            Dim DurSlabType As Object
+            Dim AmtSlabType As Object
+            Dim PerSlabType As Object
+            ' The reference ID is read from the RefID column of the first table. The other key
+            ' fields come only from the first Ref_tFRWPrdIRHdr row.
+            PrdID = dsOM.Tables(0).Rows(0)("RefID")
+            BorrwID = dsOM.Tables("Ref_tFRWPrdIRHdr").Rows(0)("BorrwID")
+            ClaimNo = dsOM.Tables("Ref_tFRWPrdIRHdr").Rows(0)("ClaimNo")
+            CyID = dsOM.Tables("Ref_tFRWPrdIRHdr").Rows(0)("CyID")
+            IRtype = dsOM.Tables("Ref_tFRWPrdIRHdr").Rows(0)("IRType")
+            EffDt = dsOM.Tables("Ref_tFRWPrdIRHdr").Rows(0)("EffDate")
+
+            strMnuID = objWELNONOGEN.FnRtnEntColValue(ColnEntVar, "evMnuId")
+            strusrid = objWELNONOGEN.FnRtnEntColValue(ColnEntVar, "evUsrId")
+            strCrtdDt = objWELNONOGEN.FnRtnEntColValue(ColnEntVar, "evLogDt")
+            Dim strOperTag As String = objWELNONOGEN.FnRtnEntColValue(ColnEntVar, "evOprtnTag")
+            Dim strLang As String = objWELNONOGEN.FnRtnEntColValue(ColnEntVar, "evUsrBrwLang")
+
+            struniqueid = strusrid & strMnuID & strCrtdDt
+            StrRet = objdal.FnChkPrID(strunqid, PrdID)
+            ' On failure, the data layer's whole result array replaces StrLclRet. strretval stays
+            ' "-1", so the final status is decided by the slab checks and que.
+            If Not StrRet(0) = "1" Then
+                StrLclRet = StrRet
+            End If
+            If strOperTag = "NC" Or strOperTag = "MC" Then
+                ' The slab check is skipped only when both status elements are "0" or both are
+                ' empty.
+                If Not ((StrLclRet(1) = "0" And StrLclRet(0) = "0") Or (StrLclRet(1) = "" And StrLclRet(0) = "")) Then
+
+                    Dim dsslab As New DataSet
+                    Dim strdurctrl As String
+                    strdurctrl = dsOM.Tables("TBLCONTROL").Rows(0)("GrdIRDET_GrdXml")
+                    Dim dsdur As New DataSet
+                    dsdur = objthedll.FnXMLToDS(strdurctrl)
+
+                    DurSlabType = dsOM.Tables("Ref_tFRWPrdIRHdr").Rows(0)("DurSlabType")
+                    AmtSlabType = dsOM.Tables("Ref_tFRWPrdIRHdr").Rows(0)("AmtSlabType")
+                    PerSlabType = dsOM.Tables("Ref_tFRWPrdIRHdr").Rows(0)("PerSlabType")
+
+                    Dim blnFilled As Boolean
+                    Dim i As Integer
+                    ' A slab type that is set needs its slab ID to be neither blank nor "0", and
+                    ' an empty slab type needs the ID to be blank or "0". The first mismatching
+                    ' row for duration, amount or percentage ends the loop. An empty grid passes.
+                    For i = 0 To dsdur.Tables(0).Rows.Count - 1
+                        If DurSlabType <> "" Then
+                            If Trim(dsdur.Tables(0).Rows(i)("DurSlabID")) = "" Or dsdur.Tables(0).Rows(i)("DurSlabID") = "0" Then
+                                blnFilled = True
+                                Exit For
+                            End If
+                        Else
+                            If Not Trim(dsdur.Tables(0).Rows(i)("DurSlabID")) = "" And dsdur.Tables(0).Rows(i)("DurSlabID") <> "0" Then
+                                blnFilled = True
+                                Exit For
+                            End If
+                        End If
+
+                        If AmtSlabType <> "" Then
+                            If Trim(dsdur.Tables(0).Rows(i)("AmtSlabID")) = "" Or dsdur.Tables(0).Rows(i)("AmtSlabID") = "0" Then
+                                blnFilled = True
+                                Exit For
+                            End If
+                        Else
+                            If Not Trim(dsdur.Tables(0).Rows(i)("AmtSlabID")) = "" And dsdur.Tables(0).Rows(i)("AmtSlabID") <> "0" Then
+                                blnFilled = True
+                                Exit For
+                            End If
+                        End If
+
+                        If PerSlabType <> "" Then
+                            If Trim(dsdur.Tables(0).Rows(i)("PercSlabID")) = "" Or dsdur.Tables(0).Rows(i)("PercSlabID") = "0" Then
+                                blnFilled = True
+                                Exit For
+                            End If
+                        Else
+                            If Not Trim(dsdur.Tables(0).Rows(i)("PercSlabID")) = "" And dsdur.Tables(0).Rows(i)("PercSlabID") <> "0" Then
+                                blnFilled = True
+                                Exit For
+                            End If
+                        End If
+
+
+                    Next i
+
+                    If blnFilled = True Then
+                        ' The V108 text is read in en-US regardless of the user's browser
+                        ' language.
+                        strerrmsg = objXMLMsg.FuncAppendMessage(strerrmsg, "V108", "VALIDATIONS", objthedll.FNReadResource("V108", "en-US", "MSG"), "")
+                        StrLclRet(1) = strerrmsg
+                        strretval = "0"
+                    Else
+                        StrRet = objdal.FuncIsValidslab(strunqid, strdurctrl)
+                        ' A "1" here marks the slab check as failed, and strretval "0" then forces
+                        ' a final status of "0". The returned rows are loaded into dsslab, but no
+                        ' per-row message is added.
+                        If StrRet(0) = "1" Then
+                            dsslab = objthedll.FnXMLToDS(StrRet(1))
+                            StrLclRet(1) = strerrmsg
+                            strretval = "0"
+                        End If
+                    End If
+                End If
+            End If
+
+            Dim dsRO As New DataSet
+            If Not strOperTag = "MC" And Not strOperTag = "NC" Then
+
+                ' For operations other than NC and MC, the existing-record check keys on
+                ' reference, borrower, claim number, currency, rate type and effective date.
+                StrRet = objdal.FncheckKyFlds(strunqid, PrdID, BorrwID, ClaimNo, CyID, IRtype, EffDt, strOperTag)
+
+                dsRO = objthedll.FnXMLToDS(StrRet(1))
+                StrRet(0) = dsRO.Tables(0).Rows(0)("msg")
+                ' msg "-1" gives que -1 with V017. "0" gives que 0 with V004 and the stored
+                ' effective date. Any other value gives que 1 with V023.
+                If StrRet(0) = "-1" Then
+                    que = CInt("-1")
+                    strerrmsg = objXMLMsg.FuncAppendMessage(strerrmsg, "V017", "VALIDATION", objthedll.FNReadResource("V017", strLang, "MSG"), "")
+                    StrLclRet(1) = strerrmsg
+                ElseIf StrRet(0) = "0" Then
+                    ' V004 here is filled with the fixed word "Records" instead of a screen
+                    ' caption.
+                    StrMsgParam = "Records"
+                    StrMsgParam = WELNONOFRW.FRW.TTXMLMessage.clsXMLMessage.FnAssgnMsgParam(StrMsgParam, objthedll.FNReadResource("V004", strLang, "MSG"))
+                    strerrmsg = objXMLMsg.FuncAppendMessage(strerrmsg, "V004", "PROCESS", StrMsgParam + " : " + dsRO.Tables(0).Rows(0)("EffDate"), "")
+                    StrLclRet(0) = "0"
+                    StrLclRet(1) = strerrmsg
+                    que = CInt("0")
+                Else
+                    StrMsgParam = "RECORD"
+                    strerrmsg1 = objthedll.FNReadResource("V023", strLang, "MSG")
+                    str = WELNONOFRW.FRW.TTXMLMessage.clsXMLMessage.FnAssgnMsgParam(StrMsgParam, strerrmsg1)
+                    strerrmsg = objXMLMsg.FuncAppendMessage(strerrmsg, "V023", "VALIDATION", str, "")
+                    StrLclRet(1) = strerrmsg
+                    StrLclRet(0) = "0"
+                    que = CInt("1")
+                End If
+            End If
+
+            ' NC and MC skip the key check, so their que is fixed here. NC behaves like msg "-1"
+            ' and MC like any other msg value.
+            If strOperTag = "NC" Then
+                que = CInt("-1")
+            End If
+            If strOperTag = "MC" Then
+                que = CInt("1")
+            End If
+
+            ' Status is "-1" when strretval is still "-1" and que is -1. It is "1" for the same
+            ' case with que 1, and "0" otherwise. Example: a clean MC returns "1".
+            If strretval = "-1" And que = -1 Then
+                StrLclRet(0) = "-1"
+            ElseIf strretval = "-1" And que = 1 Then
+                StrLclRet(0) = "1"
+            Else
+                StrLclRet(0) = "0"
+            End If
+            Return StrLclRet
+        Catch ex As Exception
+            Dim strerror As String = Err.Description
+        End Try
+    End Function
+    Public Property ScrXmlSchema() As String
+        Get
+            Return _ScrXmlSchema
+        End Get
+        Set(ByVal value As String)
+            _ScrXmlSchema = value
+        End Set
+    End Property
+    Public Property ScrXmlCaption() As String
+        Get
+            Return _ScrXmlCaption
+        End Get
+        Set(ByVal value As String)
+            _ScrXmlCaption = value
+        End Set
+    End Property
+End Class
+End Namespace
