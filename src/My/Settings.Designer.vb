@@ -43,6 +43,15 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Data Source=WELNONO.db")>  _
+        Public ReadOnly Property ConnString() As String
+            Get
+                Return CType(Me("ConnString"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 
