@@ -6,23 +6,10 @@ Public Class ChequeTests
         Return Req("N", Tbl("Sam_tStopChqDetls", "BrID=" & strBr, "PrID=" & strPrd, "AcctId=" & strAcct)).Replace(">M01<", ">" & strMnu & "<")
     End Function
 
-    <Fact>
-    Sub IssuePaymentPassesValidKeys()
-        Dim r = New BL_IssuePaymentChqDetls().FnKeyFiledValdtion("s1", Cheque("001", "FD1", "1001"))
-        Assert.Equal("-1", r(0))
-        Assert.Equal("", Msgs(r(1)))
-    End Sub
-
-    <Fact>
-    Sub StopPaymentPassesValidKeys()
-        Dim r = New BL_StopPaymentChqDetls().FnKeyFiledValdtion("s1", Cheque("001", "FD1", "1001"))
-        Assert.Equal("-1", r(0))
-        Assert.Equal("", Msgs(r(1)))
-    End Sub
-
-    ' Each key wrong in turn; the branch by the rights rule: another branch needs a rights row
-    ' for the menu, and an unknown branch never passes.
+    ' Both screens on valid keys, then each key wrong in turn; the branch by the rights rule:
+    ' another branch needs a rights row for the menu, and an unknown branch never passes.
     <Theory>
+    <InlineData("001", "FD1", "1001", "M01", "")>
     <InlineData("002", "FD1", "2001", "M01", "")>
     <InlineData("002", "FD1", "2001", "M02", "V012")>
     <InlineData("003", "FD1", "1001", "M01", "V012 V015")>
