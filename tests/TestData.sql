@@ -4,3 +4,15 @@ INSERT INTO SAM_tBrMst (BrID, BrName) VALUES ('001', 'Main branch'), ('002', 'No
 INSERT INTO SAM_tBrRights (OprBrID, BrID, MnuID) VALUES ('001', '002', 'M01');
 INSERT INTO SAM_tProductMst (PrdID, PrdName) VALUES ('FD1', 'Fixed deposit');
 INSERT INTO DEP_tDepAcctMst (BrID, PrdID, AcctID) VALUES ('001', 'FD1', '1001'), ('002', 'FD1', '2001');
+
+-- Issue 9: slabs, rates and charges of product FD9, and post-dated cheques.
+INSERT INTO SAM_tProductMst (PrdID, PrdName) VALUES ('FD9', 'Fixed deposit nine');
+INSERT INTO SAM_tSlabInfo (SlabID, SlabType) VALUES ('D91', 'Duration'), ('A91', 'Amount'), ('P91', 'Percentage');
+INSERT INTO SAM_tPrdIRHdr (PrdID, CyID, IRType, EffDate) VALUES ('FD9', 'INR', 'F', '2027-01-20');
+INSERT INTO Ref_tFRWPrdIRHdr (RefID, BorrwID, ClaimNo, CyID, IRType, EffDate) VALUES ('FD9', 'B91', 'CL91', 'INR', 'F', '2027-01-20');
+INSERT INTO SAM_tSplRateMst (SplRateID) VALUES ('SR91'), ('SR92');
+INSERT INTO SAM_tPrdSPLRates (PrdID, SplRateID, EffDate) VALUES ('FD9', 'SR91', '2027-01-20');
+INSERT INTO SAM_tChrgMst (ChrgID) VALUES ('CH91'), ('CH92');
+INSERT INTO SAM_tPrdChrgHdr (PrdID, CyID, ChrgID) VALUES ('FD9', 'INR', 'CH91');
+INSERT INTO DEP_tDepAcctMst (BrID, PrdID, AcctID) VALUES ('001', 'FD9', '9001'), ('001', 'FD9', '9002'), ('002', 'FD9', '9201'), ('003', 'FD9', '9301');
+INSERT INTO SAM_tPDC (BrID, PrdId, AcctID, ChqNo, ChqDate, ChqAmt) VALUES ('001', 'FD9', '9001', '900002', '2027-02-16', 5000), ('001', 'FD9', '9001', '900001', '2027-01-16', 5000);

@@ -1,0 +1,30 @@
+Imports WELNONO.BL_DEPOSITS
+
+Public Class PDCTests
+
+    Private Function Run(ByVal strBr As String, ByVal strPrd As String, ByVal strAcct As String) As String()
+        Return New BL_PDC_IssueScreen().FnRecValdtn("s1", Req("N", Tbl("SAM_tPDC", "BrID=" & strBr, "PrdId=" & strPrd, "AcctID=" & strAcct), Tbl("TBLCONTROL", "OprBrId=001")))
+    End Function
+
+    <Fact>
+    Sub PDCIssueAnswersStoredCheques()
+        Dim r = Run("001", "FD9", "9001")
+        Assert.Equal("1", r(0))
+        Dim rows = XElement.Parse(r(1)).Elements("SAM_tPDC").Select(Function(e) e.Element("ChqNo").Value & " " & e.Element("ChqDate").Value)
+        Assert.Equal({"900001 16/01/2027", "900002 16/02/2027"}, rows)
+    End Sub
+
+    ' Branch by the rights rule (001 may work on 002 for M01); an unknown product skips the account check.
+    <Theory>
+    <InlineData("001", "FD9", "9002", "-1", "")>
+    <InlineData("002", "FD9", "9201", "-1", "")>
+    <InlineData("003", "FD9", "9301", "0", "V025")>
+    <InlineData("001", "XX9", "9002", "0", "V002")>
+    <InlineData("001", "FD9", "9999", "0", "V002")>
+    Sub KeysAreChecked(ByVal strBr As String, ByVal strPrd As String, ByVal strAcct As String, ByVal strStatus As String, ByVal strMsgs As String)
+        Dim r = Run(strBr, strPrd, strAcct)
+        Assert.Equal(strStatus, r(0))
+        Assert.Equal(strMsgs, Msgs("<R>" & r(1) & "</R>"))
+    End Sub
+
+End Class
