@@ -22,3 +22,7 @@ CREATE TABLE SAM_tSlabInfo (SlabID TEXT PRIMARY KEY, SlabType TEXT NOT NULL,
 -- Direct-debit cards (DDC) held by customers. Status: L live.
 CREATE TABLE DEP_tDDCEntity (BrID TEXT NOT NULL, DDCNo TEXT PRIMARY KEY, CusID TEXT NOT NULL, DDCJoinDt TEXT, DDCLeftDt TEXT,
     Status TEXT NOT NULL DEFAULT 'L', VRDNo TEXT);
+
+-- Direct-debit card uploads: a debit a card and serial number, the day it was uploaded and the day it was posted.
+CREATE TABLE DEP_tDDCUpLoad (BrID TEXT NOT NULL, DDCID TEXT NOT NULL, SLNo TEXT NOT NULL, UpLoadDt TEXT NOT NULL, PostDt TEXT,
+    PRIMARY KEY (BrID, DDCID, SLNo, UpLoadDt));

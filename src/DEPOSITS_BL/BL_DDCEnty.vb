@@ -157,7 +157,7 @@ Public Class BL_DDCEnty
 
             If FnRecordValdtion.GetValue(0) = "0" Then
                 StrLclRet(0) = "0"
-                StrMsgParam = objXMLMsg.FnReadCaption(ScrCaptnSchema, "DEP_tDDCENTITY", "VRDNo")
+                StrMsgParam = objXMLMsg.FnReadCaption(ScrCaptnSchema, "DEP_tDDCEntity", "VRDNo")
                 StrMsgParam = objXMLMsg.FnAssgnMsgParam(StrMsgParam, objTTDepr.FNReadResource("V002", strLang, "MSG"))
                 StrErrMsg = objXMLMsg.FuncAppendMessage(StrErrMsg, "V002", "VALIDATION", StrMsgParam)
             End If

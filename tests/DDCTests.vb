@@ -1,0 +1,121 @@
+Imports WELNONO.DEPOSITS_BL
+Imports WELNONO.BL_Deposits
+
+Public Class DDCTests
+
+    Private Const Ctl As String = "<TBLCONTROL><OprBrId>001</OprBrId></TBLCONTROL>"
+
+    Private Function Card(ByVal strTag As String, ByVal strBr As String, ByVal strDDC As String) As String
+        Return Req(strTag, Tbl("DEP_tDDCEntity", "BrID=" & strBr, "DDCNo=" & strDDC), Ctl)
+    End Function
+
+    Private Function Entry(ByVal strTag As String, ByVal strCus As String, ByVal strVRD As String, ByVal strJoin As String, ByVal strLeft As String, ByVal strStatus As String) As String
+        Return Req(strTag, Tbl("DEP_tDDCEntity", "BrID=001", "DDCNo=7010", "CusID=" & strCus, "VRDNo=" & strVRD,
+            "DDCJoinDt=" & strJoin, "DDCLeftDt=" & strLeft, "Status=" & strStatus))
+    End Function
+
+    Private Function Upload(ByVal strBr As String, ByVal strDDC As String, Optional ByVal strSLNo As String = "9") As String
+        Return Req("N", Tbl("Dep_tDDCUpLoad", "BrID=" & strBr, "DDCID=" & strDDC, "SLNo=" & strSLNo), Ctl)
+    End Function
+
+    Private Sub Check(ByVal r() As String, ByVal strMsgs As String)
+        Assert.Equal(If(strMsgs = "", "-1", "0"), r(0))
+        Assert.Equal(strMsgs, Msgs(r(1)))
+    End Sub
+
+    <Fact>
+    Sub EntryKeyPassesKnownCard()
+        Check(New BL_DDCEnty().FnKeyFiledValdtion("s1", Card("M", "001", "7001")), "")
+    End Sub
+
+    <Fact>
+    Sub EntryRecordPassesNewCard()
+        Check(New BL_DDCEnty().FnRecordValdtion("s1", Entry("N", "C703", "7101", "16/12/2026", "", "L")), "")
+    End Sub
+
+    <Fact>
+    Sub PostingKeyPasses()
+        Check(New BL_DDCPosting().FnKeyvaldtn("s1", Upload("001", "7001")), "")
+    End Sub
+
+    <Fact>
+    Sub PostingFindsNoPosting()
+        Check(New BL_DDCPosting().FnChkExists("s1", Upload("001", "7001")), "")
+    End Sub
+
+    <Fact>
+    Sub UpLoadKeyPasses()
+        Check(New BL_DDCUpLoad().FnKeyvaldtn("s1", Upload("001", "7001")), "")
+    End Sub
+
+    <Fact>
+    Sub UpLoadFindsNoUpload()
+        Check(New BL_DDCUpLoad().FnChkExists("s1", Upload("001", "7001")), "")
+    End Sub
+
+    <Fact>
+    Sub TextFileKeyPasses()
+        Check(New BL_DDCTxtFleGen().FnKeyvaldtn("s1", Card("E", "001", "7001")), "")
+    End Sub
+
+    ' Modes M and V need the card at that branch; a failed branch check skips the card check.
+    <Theory>
+    <InlineData("V", "001", "7999", "V017")>
+    <InlineData("M", "002", "7001", "V017")>
+    <InlineData("M", "003", "7001", "V012")>
+    <InlineData("N", "001", "7999", "")>
+    Sub EntryKeyNeedsCardAtBranch(ByVal strTag As String, ByVal strBr As String, ByVal strDDC As String, ByVal strMsgs As String)
+        Check(New BL_DDCEnty().FnKeyFiledValdtion("s1", Card(strTag, strBr, strDDC)), strMsgs)
+    End Sub
+
+    ' Customer, one live card a customer (the card being modified is the customer's own), left date
+    ' only once the card is no longer live and not before the join date, VRD number an account at the branch.
+    <Theory>
+    <InlineData("N", "C799", "7101", "16/12/2026", "", "L", "V002")>
+    <InlineData("N", "C701", "7101", "16/12/2026", "", "L", "V023")>
+    <InlineData("M", "C701", "7101", "05/01/2026", "", "L", "")>
+    <InlineData("N", "C702", "7101", "16/12/2026", "", "L", "")>
+    <InlineData("M", "C701", "7101", "05/01/2026", "20/12/2026", "L", "V158")>
+    <InlineData("N", "C703", "7999", "16/12/2026", "", "L", "V002")>
+    <InlineData("M", "C702", "7101", "01/03/2025", "01/02/2025", "C", "V005")>
+    Sub EntryRecordRules(ByVal strTag As String, ByVal strCus As String, ByVal strVRD As String, ByVal strJoin As String, ByVal strLeft As String, ByVal strStatus As String, ByVal strMsgs As String)
+        Check(New BL_DDCEnty().FnRecordValdtion("s1", Entry(strTag, strCus, strVRD, strJoin, strLeft, strStatus)), strMsgs)
+    End Sub
+
+    <Fact>
+    Sub EntryRecordNamesTheVRDField()
+        Dim objBL As New BL_DDCEnty With {.ScrXmlCaption = "<CAPTIONS><DEP_tDDCEntity><VRDNo>VRD number</VRDNo></DEP_tDDCEntity></CAPTIONS>"}
+        Assert.Contains(">VRD number is not valid<", objBL.FnRecordValdtion("s1", Entry("N", "C703", "7999", "", "", "L"))(1))
+    End Sub
+
+    ' The three screens share one card check: a card must be live. Both failures are reported.
+    <Theory>
+    <InlineData("003", "7999", "V025 V025")>
+    <InlineData("001", "7002", "V025")>
+    Sub BranchAndCardAreCheckedTogether(ByVal strBr As String, ByVal strDDC As String, ByVal strMsgs As String)
+        Check(New BL_DDCPosting().FnKeyvaldtn("s1", Upload(strBr, strDDC)), strMsgs)
+        Check(New BL_DDCUpLoad().FnKeyvaldtn("s1", Upload(strBr, strDDC)), strMsgs)
+        Check(New BL_DDCTxtFleGen().FnKeyvaldtn("s1", Card("E", strBr, strDDC)), strMsgs)
+    End Sub
+
+    ' The text file screen checks only under tag E, and skips an empty card number.
+    <Theory>
+    <InlineData("E", "001", "", "")>
+    <InlineData("E", "003", "", "V025")>
+    <InlineData("N", "003", "7999", "")>
+    Sub TextFileChecksOnlyWhatIsGiven(ByVal strTag As String, ByVal strBr As String, ByVal strDDC As String, ByVal strMsgs As String)
+        Check(New BL_DDCTxtFleGen().FnKeyvaldtn("s1", Card(strTag, strBr, strDDC)), strMsgs)
+    End Sub
+
+    ' Card 7001 at 001: serial 1 uploaded today, 2 uploaded and posted today, 3 both yesterday.
+    <Theory>
+    <InlineData("001", "1", "V017", "")>
+    <InlineData("001", "2", "V017", "V017")>
+    <InlineData("001", "3", "", "")>
+    <InlineData("002", "1", "", "")>
+    Sub DuplicatesAreByBranchCardSerialAndDay(ByVal strBr As String, ByVal strSLNo As String, ByVal strUpLoadMsgs As String, ByVal strPostMsgs As String)
+        Check(New BL_DDCUpLoad().FnChkExists("s1", Upload(strBr, "7001", strSLNo)), strUpLoadMsgs)
+        Check(New BL_DDCPosting().FnChkExists("s1", Upload(strBr, "7001", strSLNo)), strPostMsgs)
+    End Sub
+
+End Class
