@@ -33,3 +33,7 @@ CREATE TABLE SAM_tChrgMst (ChrgID TEXT PRIMARY KEY);
 CREATE TABLE SAM_tPrdChrgHdr (PrdID TEXT NOT NULL, CyID TEXT NOT NULL, ChrgID TEXT NOT NULL, PRIMARY KEY (PrdID, CyID, ChrgID));
 CREATE TABLE SAM_tPDC (BrID TEXT NOT NULL, PrdId TEXT NOT NULL, AcctID TEXT NOT NULL, ChqNo TEXT NOT NULL, ChqDate TEXT, ChqAmt REAL,
     PRIMARY KEY (BrID, PrdId, AcctID, ChqNo));
+
+-- Direct-debit card uploads: a debit a card and serial number, the day it was uploaded and the day it was posted.
+CREATE TABLE DEP_tDDCUpLoad (BrID TEXT NOT NULL, DDCID TEXT NOT NULL, SLNo TEXT NOT NULL, UpLoadDt TEXT NOT NULL, PostDt TEXT,
+    PRIMARY KEY (BrID, DDCID, SLNo, UpLoadDt));

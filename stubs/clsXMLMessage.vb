@@ -63,12 +63,16 @@ Namespace WELNONOFRW.FRW.TTXMLMessage
             Return strErrMsg & msg.ToString(SaveOptions.DisableFormatting)
         End Function
 
-        ''' <summary>The field's caption from the caption XML, "" when there is none.</summary>
+        ''' <summary>
+        ''' The field's caption from the caption XML, "" when there is none. Table and field names
+        ''' match without regard to case, as the DataSet's do.
+        ''' </summary>
         Public Shared Function FnReadCaption(ByVal strCaptionXML As String, ByVal strTable As String, ByVal strField As String) As String
             If String.IsNullOrEmpty(strCaptionXML) Then Return ""
-            Dim tbl As XElement = XElement.Parse(strCaptionXML).Element(strTable)
-            If tbl Is Nothing OrElse tbl.Element(strField) Is Nothing Then Return ""
-            Return tbl.Element(strField).Value
+            Dim Named = Function(e As XElement, strName As String) String.Equals(e.Name.LocalName, strName, StringComparison.OrdinalIgnoreCase)
+            Dim caption As XElement = XElement.Parse(strCaptionXML).Elements().Where(Function(t) Named(t, strTable)).
+                Elements().FirstOrDefault(Function(f) Named(f, strField))
+            Return If(caption Is Nothing, "", caption.Value)
         End Function
 
         ''' <summary>The text with {0}, {1}, ... replaced by the |-separated parameters in order.</summary>
