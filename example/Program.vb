@@ -10,8 +10,9 @@ Module Program
         Dim typ As Type = GetType(WELNONO.DAL_SAMCommon).Assembly.GetTypes().First(Function(t) t.Name = args(0))
         Dim objBL As Object = Activator.CreateInstance(typ)
         objBL.ScrXmlSchema = ""
-        objBL.ScrXmlCaption = If(args.Length > 3 AndAlso args(3) <> "-", IO.File.ReadAllText(args(3)), "")
+        If typ.GetProperty("ScrXmlCaption") IsNot Nothing Then objBL.ScrXmlCaption = If(args.Length > 3 AndAlso args(3) <> "-", IO.File.ReadAllText(args(3)), "")
         Dim lstArgs As New List(Of Object) From {Guid.NewGuid().ToString(), IO.File.ReadAllText(args(2))}
+        If typ.GetMethod(args(1)).GetParameters().Length = 1 Then lstArgs.RemoveAt(0) ' a method that takes the request alone
         lstArgs.AddRange(args.Skip(4))
         Dim strAnswer() As String = CallByName(objBL, args(1), CallType.Method, lstArgs.ToArray())
         Console.WriteLine(strAnswer(0))

@@ -22,3 +22,7 @@ CREATE TABLE SAM_tSlabInfo (SlabID TEXT PRIMARY KEY, SlabType TEXT NOT NULL,
 -- Direct-debit cards (DDC) held by customers. Status: L live.
 CREATE TABLE DEP_tDDCEntity (BrID TEXT NOT NULL, DDCNo TEXT PRIMARY KEY, CusID TEXT NOT NULL, DDCJoinDt TEXT, DDCLeftDt TEXT,
     Status TEXT NOT NULL DEFAULT 'L', VRDNo TEXT);
+
+-- Instalment ledger headers: one a deposit account and instalment group, with the DDC id paying it.
+CREATE TABLE DEP_tInstLdgrHdr (BrID TEXT NOT NULL, PrdID TEXT NOT NULL, AcctID TEXT NOT NULL, InsGrpID TEXT NOT NULL, DDCID TEXT,
+    PRIMARY KEY (BrID, PrdID, AcctID, InsGrpID));

@@ -148,7 +148,7 @@ Public Class BL_ChangeDDCID
             strAcctid = dsObj.Tables("DEP_tInstLdgrHdr").Rows(0)("AcctID")
             strInsgrpID = dsObj.Tables("DEP_tInstLdgrHdr").Rows(0)("InsGrpID")
             strChkDdcid = objDAL.FnChkDDCID(strUnqID, strBrCode, strprod, strAcctid, strInsgrpID)
-            If DErr(0) = "0" Then
+            If strChkDdcid = "0" Then
                 StrLclRet(0) = "0"
                 StrMsgParam = clsXMLMessage.FnAssgnMsgParam(StrMsgParam, objTTDepr.FNReadResource("V002", strLang, "MSG"))
                 StrErrMsg = objXMLMsg.FuncAppendMessage(StrErrMsg, "V002", "VALIDATION", StrMsgParam, "")

@@ -41,14 +41,14 @@ Public Class BL_DepInstLdgr
             strBsnsXML = dsDep.Tables("TBLCONTROL").Rows(0).Item("BOXML")
 
             dsHdrDet = New DataSet : dsHdrDet = FnBuildHdrXML(strUniqueID, strBsnsXML, strOprBrID)
-            For inti = 0 To dsHdrDet.Tables(0).Rows.Count
+            For inti = 0 To dsHdrDet.Tables(0).Rows.Count - 1
                 If objBLVldn.Fn_sSelBrName(strUniqueID, CStr(dsHdrDet.Tables(0).Rows(0).Item("BrID"))) = "" Then StrLclRet(0) = "0"
                 If Not StrLclRet(0) = "-1" Then
                     IntResult = 0
                     StrErrMsg = objXMLMsg.FuncAppendMessage(StrErrMsg, "V012", "PROCESS", objTDll.FNReadResource("V012", strLang, "MSG"), "")
                 End If
 
-                If objBLVldn.Fn_sSelProductName(strUniqueID, CStr(dsHdrDet.Tables(0).Rows(0).Item("PrdID"))) = "" Then StrLclRet(0) = "0"
+                If objBLVldn.Fn_sSelProductName(strUniqueID, CStr(dsHdrDet.Tables(0).Rows(0).Item("PrdID"))) = "" Then StrLclRet(0) = "0" Else StrLclRet(0) = "-1"
                 If Not StrLclRet(0) = "-1" Then
                     IntResult = 0
                     StrErrMsg = objXMLMsg.FuncAppendMessage(StrErrMsg, "V009", "VALIDATION", objTDll.FNReadResource("V009", strLang, "MSG"), "")
@@ -56,7 +56,7 @@ Public Class BL_DepInstLdgr
 
                 ' The account must exist under this branch and product together, not only on its
                 ' own.
-                If objBLVldn.Fn_SAM_sSelChkACNo(strUniqueID, CStr(dsHdrDet.Tables(0).Rows(0).Item("BrID")), CStr(dsHdrDet.Tables(0).Rows(0).Item("PrdID")), CStr(dsHdrDet.Tables(0).Rows(0).Item("AcctID"))) = "" Then StrLclRet(0) = "0"
+                If objBLVldn.Fn_SAM_sSelChkACNo(strUniqueID, CStr(dsHdrDet.Tables(0).Rows(0).Item("BrID")), CStr(dsHdrDet.Tables(0).Rows(0).Item("PrdID")), CStr(dsHdrDet.Tables(0).Rows(0).Item("AcctID"))) = "" Then StrLclRet(0) = "0" Else StrLclRet(0) = "-1"
                 If Not StrLclRet(0) = "-1" Then
                     IntResult = 0
                     StrErrMsg = objXMLMsg.FuncAppendMessage(StrErrMsg, "V015", "VALIDATION", objTDll.FNReadResource("V015", strLang, "MSG"), "")
