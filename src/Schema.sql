@@ -37,3 +37,7 @@ CREATE TABLE SAM_tPDC (BrID TEXT NOT NULL, PrdId TEXT NOT NULL, AcctID TEXT NOT 
 -- Direct-debit card uploads: a debit a card and serial number, the day it was uploaded and the day it was posted.
 CREATE TABLE DEP_tDDCUpLoad (BrID TEXT NOT NULL, DDCID TEXT NOT NULL, SLNo TEXT NOT NULL, UpLoadDt TEXT NOT NULL, PostDt TEXT,
     PRIMARY KEY (BrID, DDCID, SLNo, UpLoadDt));
+
+-- Instalment ledger headers: one a deposit account and instalment group, with the DDC id paying it.
+CREATE TABLE DEP_tInstLdgrHdr (BrID TEXT NOT NULL, PrdID TEXT NOT NULL, AcctID TEXT NOT NULL, InsGrpID TEXT NOT NULL, DDCID TEXT,
+    PRIMARY KEY (BrID, PrdID, AcctID, InsGrpID));

@@ -25,3 +25,10 @@ INSERT INTO DEP_tDDCEntity (BrID, DDCNo, CusID, DDCJoinDt, DDCLeftDt, Status, VR
     ('001', '7001', 'C701', '2026-01-05', NULL, 'L', '7101'), ('001', '7002', 'C702', '2025-03-01', '2026-06-30', 'C', '7101');
 INSERT INTO DEP_tDDCUpLoad (BrID, DDCID, SLNo, UpLoadDt, PostDt) VALUES
     ('001', '7001', '1', '2026-12-16', NULL), ('001', '7001', '2', '2026-12-16', '2026-12-16'), ('001', '7001', '3', '2026-12-15', '2026-12-15');
+
+-- Issue 6: account status change, instalment ledgers and DDC id change.
+INSERT INTO SAM_tProductMst (PrdID, PrdName) VALUES ('RD6', 'Recurring deposit');
+-- 6001 open, 6002 closed, 6003 not authorised; 6201 at branch 002.
+INSERT INTO DEP_tDepAcctMst (BrID, PrdID, AcctID, AcctStatus, AuthStatus) VALUES ('001', 'RD6', '6001', 'O', 'Y'),
+    ('001', 'RD6', '6002', 'C', 'Y'), ('001', 'RD6', '6003', 'O', 'N'), ('002', 'RD6', '6201', 'O', 'Y');
+INSERT INTO DEP_tInstLdgrHdr (BrID, PrdID, AcctID, InsGrpID, DDCID) VALUES ('001', 'RD6', '6001', '61', '6501'), ('002', 'RD6', '6201', '61', '6502');
