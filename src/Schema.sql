@@ -9,7 +9,7 @@ CREATE TABLE CUS_tCusMst (CusID TEXT PRIMARY KEY, BrID TEXT NOT NULL, CusName TE
 
 -- Products and the accounts opened under them. AcctStatus: O open, F frozen, C closed.
 -- AuthStatus: Y once the account is authorised.
-CREATE TABLE SAM_tProductMst (PrdID TEXT PRIMARY KEY, PrdName TEXT NOT NULL);
+CREATE TABLE SAM_tProductMst (PrdID TEXT PRIMARY KEY, PrdName TEXT NOT NULL, PrdShrtDesc TEXT);
 CREATE TABLE DEP_tDepAcctMst (BrID TEXT NOT NULL, PrdID TEXT NOT NULL, AcctID TEXT NOT NULL, CusID TEXT, AccType TEXT,
     AcctStatus TEXT NOT NULL DEFAULT 'O', AuthStatus TEXT NOT NULL DEFAULT 'Y', DepEffDt TEXT, MatDt TEXT,
     PRIMARY KEY (BrID, PrdID, AcctID));
