@@ -32,3 +32,9 @@ INSERT INTO SAM_tProductMst (PrdID, PrdName) VALUES ('RD6', 'Recurring deposit')
 INSERT INTO DEP_tDepAcctMst (BrID, PrdID, AcctID, AcctStatus, AuthStatus) VALUES ('001', 'RD6', '6001', 'O', 'Y'),
     ('001', 'RD6', '6002', 'C', 'Y'), ('001', 'RD6', '6003', 'O', 'N'), ('002', 'RD6', '6201', 'O', 'Y');
 INSERT INTO DEP_tInstLdgrHdr (BrID, PrdID, AcctID, InsGrpID, DDCID) VALUES ('001', 'RD6', '6001', '61', '6501'), ('002', 'RD6', '6201', '61', '6502');
+
+-- Issue 8: a product with a short description, and one stored slab of each type (803 has no upper amount).
+INSERT INTO SAM_tProductMst (PrdID, PrdName, PrdShrtDesc) VALUES ('FD8', 'Fixed deposit eight', 'FD EIGHT');
+INSERT INTO SAM_tSlabInfo (SlabID, SlabType, LowerLmtYrs, LowerLmtMns, LowerLmtDays, UpperLmtYrs, UpperLmtMns, UpperLmtDays) VALUES ('801', 'Duration', 0, 0, 8, 1, 8, 28);
+INSERT INTO SAM_tSlabInfo (SlabID, SlabType, LowerLimitAmt, UpperLimitAmt) VALUES ('802', 'Amount', 8800, 8899), ('803', 'Amount', 8800000, 0);
+INSERT INTO SAM_tSlabInfo (SlabID, SlabType, LowerLimitPerc, UpperLimitPerc) VALUES ('804', 'Percentage', 8, 18);
