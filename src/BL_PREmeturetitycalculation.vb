@@ -148,7 +148,7 @@ Public Class BL_PREmeturetitycalculation
             End If
             'END 
 
-            If StrarrAcct(0) = 0 Then
+            If StrarrAcct(0) = 0 Or Strresult = "0" Then
                 strReturn(0) = "0"
             Else
                 strReturn(0) = "-1"

@@ -22,3 +22,13 @@ CREATE TABLE SAM_tSlabInfo (SlabID TEXT PRIMARY KEY, SlabType TEXT NOT NULL,
 -- Direct-debit cards (DDC) held by customers. Status: L live.
 CREATE TABLE DEP_tDDCEntity (BrID TEXT NOT NULL, DDCNo TEXT PRIMARY KEY, CusID TEXT NOT NULL, DDCJoinDt TEXT, DDCLeftDt TEXT,
     Status TEXT NOT NULL DEFAULT 'L', VRDNo TEXT);
+
+-- Certificates: receipt forms issued to a branch by instrument type (for deposit receipts, the product),
+-- the certificates printed on them (CertType origin, Dup, Renew, Can; AuthStatus Y once authorised),
+-- the instruments cancelled, and the receipt number a deposit's renewal was allotted.
+CREATE TABLE DEP_tInstrIssDetl (BrID TEXT NOT NULL, InvType TEXT NOT NULL, ReceiptNo TEXT NOT NULL, PRIMARY KEY (BrID, InvType, ReceiptNo));
+CREATE TABLE DEP_tDupCertDetl (BrID TEXT NOT NULL, PrdID TEXT NOT NULL, AcctID TEXT NOT NULL, ReceiptID TEXT NOT NULL,
+    CertType TEXT NOT NULL, ReceiptNo TEXT NOT NULL, CertIssDt TEXT, AuthStatus TEXT NOT NULL DEFAULT 'N');
+CREATE TABLE DEP_tInstrCancDetl (BrID TEXT NOT NULL, InvType TEXT NOT NULL, AcctId TEXT NOT NULL, ReceiptNo TEXT NOT NULL,
+    ChqNo TEXT NOT NULL, CancDt TEXT);
+ALTER TABLE DEP_tDepAcctMst ADD COLUMN RenewReceiptNo TEXT;
