@@ -11,7 +11,7 @@ CREATE TABLE CUS_tCusMst (CusID TEXT PRIMARY KEY, BrID TEXT NOT NULL, CusName TE
 -- AuthStatus: Y once the account is authorised.
 CREATE TABLE SAM_tProductMst (PrdID TEXT PRIMARY KEY, PrdName TEXT NOT NULL, PrdShrtDesc TEXT);
 CREATE TABLE DEP_tDepAcctMst (BrID TEXT NOT NULL, PrdID TEXT NOT NULL, AcctID TEXT NOT NULL, CusID TEXT, AccType TEXT,
-    AcctStatus TEXT NOT NULL DEFAULT 'O', AuthStatus TEXT NOT NULL DEFAULT 'Y', DepEffDt TEXT, MatDt TEXT,
+    AcctStatus TEXT NOT NULL DEFAULT 'O', AuthStatus TEXT NOT NULL DEFAULT 'Y', DepEffDt TEXT, MatDt TEXT, RenewReceiptNo TEXT,
     PRIMARY KEY (BrID, PrdID, AcctID));
 
 -- Slabs: a duration, amount or percentage range that rates and charges are set by.
@@ -41,3 +41,12 @@ CREATE TABLE DEP_tDDCUpLoad (BrID TEXT NOT NULL, DDCID TEXT NOT NULL, SLNo TEXT 
 -- Instalment ledger headers: one a deposit account and instalment group, with the DDC id paying it.
 CREATE TABLE DEP_tInstLdgrHdr (BrID TEXT NOT NULL, PrdID TEXT NOT NULL, AcctID TEXT NOT NULL, InsGrpID TEXT NOT NULL, DDCID TEXT,
     PRIMARY KEY (BrID, PrdID, AcctID, InsGrpID));
+
+-- Certificates: receipt forms issued to a branch by instrument type (for deposit receipts, the product),
+-- the certificates printed on them (CertType origin, Dup, Renew, Can; AuthStatus Y once authorised),
+-- and the instruments cancelled. DEP_tDepAcctMst.RenewReceiptNo: the receipt number a deposit's renewal was allotted.
+CREATE TABLE DEP_tInstrIssDetl (BrID TEXT NOT NULL, InvType TEXT NOT NULL, ReceiptNo TEXT NOT NULL, PRIMARY KEY (BrID, InvType, ReceiptNo));
+CREATE TABLE DEP_tDupCertDetl (BrID TEXT NOT NULL, PrdID TEXT NOT NULL, AcctID TEXT NOT NULL, ReceiptID TEXT NOT NULL,
+    CertType TEXT NOT NULL, ReceiptNo TEXT NOT NULL, CertIssDt TEXT, AuthStatus TEXT NOT NULL DEFAULT 'N');
+CREATE TABLE DEP_tInstrCancDetl (BrID TEXT NOT NULL, InvType TEXT NOT NULL, AcctId TEXT NOT NULL, ReceiptNo TEXT NOT NULL,
+    ChqNo TEXT NOT NULL, CancDt TEXT);
