@@ -22,3 +22,11 @@ CREATE TABLE SAM_tSlabInfo (SlabID TEXT PRIMARY KEY, SlabType TEXT NOT NULL,
 -- Direct-debit cards (DDC) held by customers. Status: L live.
 CREATE TABLE DEP_tDDCEntity (BrID TEXT NOT NULL, DDCNo TEXT PRIMARY KEY, CusID TEXT NOT NULL, DDCJoinDt TEXT, DDCLeftDt TEXT,
     Status TEXT NOT NULL DEFAULT 'L', VRDNo TEXT);
+
+-- Account opening and renewal: a screen's product group (SB, NOSB, RD, FD), product parameters (Y/N), relations, renewals of old accounts.
+CREATE TABLE DEP_tScrGroup (ScrID TEXT PRIMARY KEY, GroupID TEXT NOT NULL);
+CREATE TABLE SAM_tPrdParams (PrdID TEXT PRIMARY KEY, IsDDCReqd TEXT NOT NULL DEFAULT 'N', IsODAllowed TEXT NOT NULL DEFAULT 'N',
+    IsIntDevAllowed TEXT NOT NULL DEFAULT 'N', MinIntSpread NUMERIC, MaxIntSpread NUMERIC);
+CREATE TABLE SAM_tRelnMst (RelnID TEXT PRIMARY KEY, RelnName TEXT NOT NULL);
+CREATE TABLE DEP_tRenewalDetails (BrID TEXT NOT NULL, PrdID TEXT NOT NULL, OldAcctID TEXT NOT NULL, AuthStatus TEXT NOT NULL DEFAULT 'N',
+    PRIMARY KEY (BrID, PrdID, OldAcctID));
