@@ -50,3 +50,11 @@ CREATE TABLE DEP_tDupCertDetl (BrID TEXT NOT NULL, PrdID TEXT NOT NULL, AcctID T
     CertType TEXT NOT NULL, ReceiptNo TEXT NOT NULL, CertIssDt TEXT, AuthStatus TEXT NOT NULL DEFAULT 'N');
 CREATE TABLE DEP_tInstrCancDetl (BrID TEXT NOT NULL, InvType TEXT NOT NULL, AcctId TEXT NOT NULL, ReceiptNo TEXT NOT NULL,
     ChqNo TEXT NOT NULL, CancDt TEXT);
+
+-- Account opening and renewal: a screen's product group (SB, NOSB, RD, FD), product parameters (Y/N), relations, renewals of old accounts.
+CREATE TABLE DEP_tScrGroup (ScrID TEXT PRIMARY KEY, GroupID TEXT NOT NULL);
+CREATE TABLE SAM_tPrdParams (PrdID TEXT PRIMARY KEY, IsDDCReqd TEXT NOT NULL DEFAULT 'N', IsODAllowed TEXT NOT NULL DEFAULT 'N',
+    IsIntDevAllowed TEXT NOT NULL DEFAULT 'N', MinIntSpread NUMERIC, MaxIntSpread NUMERIC);
+CREATE TABLE SAM_tRelnMst (RelnID TEXT PRIMARY KEY, RelnName TEXT NOT NULL);
+CREATE TABLE DEP_tRenewalDetails (BrID TEXT NOT NULL, PrdID TEXT NOT NULL, OldAcctID TEXT NOT NULL, AuthStatus TEXT NOT NULL DEFAULT 'N',
+    PRIMARY KEY (BrID, PrdID, OldAcctID));
