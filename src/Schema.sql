@@ -22,3 +22,13 @@ CREATE TABLE SAM_tSlabInfo (SlabID TEXT PRIMARY KEY, SlabType TEXT NOT NULL,
 -- Direct-debit cards (DDC) held by customers. Status: L live.
 CREATE TABLE DEP_tDDCEntity (BrID TEXT NOT NULL, DDCNo TEXT PRIMARY KEY, CusID TEXT NOT NULL, DDCJoinDt TEXT, DDCLeftDt TEXT,
     Status TEXT NOT NULL DEFAULT 'L', VRDNo TEXT);
+
+-- Signatories (how many an account takes), joint holders (AccType SIN takes none, EOS one), product groups, liens.
+ALTER TABLE DEP_tDepAcctMst ADD COLUMN NoofAllowpersn INTEGER NOT NULL DEFAULT 0;
+ALTER TABLE SAM_tProductMst ADD COLUMN GroupID TEXT;
+CREATE TABLE DEP_tAuthoriseDetl (BrID TEXT NOT NULL, PrdID TEXT NOT NULL, AcctID TEXT NOT NULL, AuthID TEXT NOT NULL, AuthAddress TEXT,
+    PRIMARY KEY (BrID, PrdID, AcctID, AuthID));
+CREATE TABLE DEP_tDepJointHldrDetl (BrID TEXT NOT NULL, PrdID TEXT NOT NULL, AcctID TEXT NOT NULL, JntHldrID TEXT NOT NULL, JNADD TEXT,
+    PRIMARY KEY (BrID, PrdID, AcctID, JntHldrID));
+CREATE TABLE SAM_tLienRefDet (BrID TEXT NOT NULL, PrdID TEXT NOT NULL, AcctID TEXT NOT NULL, LienRefNo TEXT NOT NULL, LienAmt REAL NOT NULL,
+    LienDt TEXT NOT NULL, PRIMARY KEY (BrID, PrdID, AcctID, LienRefNo));
