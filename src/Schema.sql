@@ -9,9 +9,10 @@ CREATE TABLE CUS_tCusMst (CusID TEXT PRIMARY KEY, BrID TEXT NOT NULL, CusName TE
 
 -- Products and the accounts opened under them. AcctStatus: O open, F frozen, C closed.
 -- AuthStatus: Y once the account is authorised.
-CREATE TABLE SAM_tProductMst (PrdID TEXT PRIMARY KEY, PrdName TEXT NOT NULL, PrdShrtDesc TEXT);
+CREATE TABLE SAM_tProductMst (PrdID TEXT PRIMARY KEY, PrdName TEXT NOT NULL, PrdShrtDesc TEXT, GroupID TEXT);
 CREATE TABLE DEP_tDepAcctMst (BrID TEXT NOT NULL, PrdID TEXT NOT NULL, AcctID TEXT NOT NULL, CusID TEXT, AccType TEXT,
     AcctStatus TEXT NOT NULL DEFAULT 'O', AuthStatus TEXT NOT NULL DEFAULT 'Y', DepEffDt TEXT, MatDt TEXT, RenewReceiptNo TEXT,
+    NoofAllowpersn INTEGER NOT NULL DEFAULT 0,
     PRIMARY KEY (BrID, PrdID, AcctID));
 
 -- Slabs: a duration, amount or percentage range that rates and charges are set by.
@@ -58,3 +59,12 @@ CREATE TABLE SAM_tPrdParams (PrdID TEXT PRIMARY KEY, IsDDCReqd TEXT NOT NULL DEF
 CREATE TABLE SAM_tRelnMst (RelnID TEXT PRIMARY KEY, RelnName TEXT NOT NULL);
 CREATE TABLE DEP_tRenewalDetails (BrID TEXT NOT NULL, PrdID TEXT NOT NULL, OldAcctID TEXT NOT NULL, AuthStatus TEXT NOT NULL DEFAULT 'N',
     PRIMARY KEY (BrID, PrdID, OldAcctID));
+
+-- Signatories (DEP_tDepAcctMst.NoofAllowpersn: how many an account takes), joint holders (AccType SIN takes none,
+-- EOS one), liens (on products of the group SAM_tProductMst.GroupID).
+CREATE TABLE DEP_tAuthoriseDetl (BrID TEXT NOT NULL, PrdID TEXT NOT NULL, AcctID TEXT NOT NULL, AuthID TEXT NOT NULL, AuthAddress TEXT,
+    PRIMARY KEY (BrID, PrdID, AcctID, AuthID));
+CREATE TABLE DEP_tDepJointHldrDetl (BrID TEXT NOT NULL, PrdID TEXT NOT NULL, AcctID TEXT NOT NULL, JntHldrID TEXT NOT NULL, JNADD TEXT,
+    PRIMARY KEY (BrID, PrdID, AcctID, JntHldrID));
+CREATE TABLE SAM_tLienRefDet (BrID TEXT NOT NULL, PrdID TEXT NOT NULL, AcctID TEXT NOT NULL, LienRefNo TEXT NOT NULL, LienAmt REAL NOT NULL,
+    LienDt TEXT NOT NULL, PRIMARY KEY (BrID, PrdID, AcctID, LienRefNo));

@@ -69,3 +69,13 @@ INSERT INTO DEP_tDepAcctMst (BrID, PrdID, AcctID, CusID, AcctStatus, MatDt) VALU
     ('001', 'FD4', '4002', 'C403', 'F', '2026-12-01'), ('001', 'FD4', '4003', 'C403', 'O', '2027-06-01'),
     ('001', 'FD4', '4004', 'C403', 'O', '2026-11-01'), ('001', 'FD4', '4005', 'C403', 'O', '2026-11-01');
 INSERT INTO DEP_tRenewalDetails (BrID, PrdID, OldAcctID, AuthStatus) VALUES ('001', 'FD4', '4004', 'Y'), ('001', 'FD4', '4005', 'N');
+
+-- Issue 5: signatories, joint holders and liens. 5001 JNT, 2 signatories, holders and a lien stored;
+-- 5002 EOS, 1 signatory allowed, nothing stored; 5003 single, no signatories allowed.
+INSERT INTO CUS_tCusMst (CusID, BrID, CusName) VALUES ('C501', '001', 'Asha Rao'), ('C502', '001', 'Ravi Rao'), ('C503', '001', 'Uma Das');
+INSERT INTO SAM_tProductMst (PrdID, PrdName, GroupID) VALUES ('FD5', 'Fixed deposit', 'DEP'), ('SB5', 'Savings', 'SB');
+INSERT INTO DEP_tDepAcctMst (BrID, PrdID, AcctID, CusID, AccType, NoofAllowpersn) VALUES ('001', 'FD5', '5001', 'C501', 'JNT', 2),
+    ('001', 'FD5', '5002', 'C501', 'EOS', 1), ('001', 'FD5', '5003', 'C501', 'SIN', 0), ('001', 'SB5', '5004', 'C501', 'SIN', 0);
+INSERT INTO DEP_tAuthoriseDetl (BrID, PrdID, AcctID, AuthID, AuthAddress) VALUES ('001', 'FD5', '5001', 'C502', 'Pune'), ('001', 'FD5', '5001', 'C503', 'Goa');
+INSERT INTO DEP_tDepJointHldrDetl (BrID, PrdID, AcctID, JntHldrID, JNADD) VALUES ('001', 'FD5', '5001', 'C502', 'Pune');
+INSERT INTO SAM_tLienRefDet (BrID, PrdID, AcctID, LienRefNo, LienAmt, LienDt) VALUES ('001', 'FD5', '5001', 'L501', 50000, '2026-11-02');
