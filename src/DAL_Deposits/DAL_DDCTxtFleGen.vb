@@ -1,11 +1,11 @@
 Namespace DAL_Deposits
     ''' <summary>
     ''' Lookups for the direct-debit card text file screen; its card check also serves the posting
-    ''' and upload screens.
+    ''' and upload screens, whose classes inherit it.
     ''' </summary>
     Public Class DAL_DDCTxtFleGen
 
-        Private objWELNONO As New DAL_WELNONO.clsWELNONO
+        Protected objWELNONO As New DAL_WELNONO.clsWELNONO
 
         ''' <summary>(0) "1" and the card's XML when the card is live, else (0) "0".</summary>
         Public Function FunDDCNoChk(ByVal struniqueid As String, ByVal strDDCID As String) As String()
