@@ -21,8 +21,7 @@ CREATE TABLE SAM_tSlabInfo (SlabID TEXT PRIMARY KEY, SlabType TEXT NOT NULL,
     LowerLimitAmt REAL, UpperLimitAmt REAL, LowerLimitPerc REAL, UpperLimitPerc REAL);
 
 -- Direct-debit cards (DDC) held by customers. Status: L live.
-CREATE TABLE DEP_tDDCEntity (BrID TEXT NOT NULL, DDCNo TEXT PRIMARY KEY, CusID TEXT NOT NULL, DDCJoinDt TEXT, DDCLeftDt TEXT,
-    Status TEXT NOT NULL DEFAULT 'L', VRDNo TEXT);
+CREATE TABLE DEP_tDDCEntity (BrID TEXT NOT NULL, DDCNo TEXT PRIMARY KEY, CusID TEXT NOT NULL, Status TEXT NOT NULL DEFAULT 'L');
 
 -- Rates and charges set per product (interest rates, refinance rates, special rates, charges), and post-dated cheques.
 CREATE TABLE SAM_tPrdIRHdr (PrdID TEXT NOT NULL, CyID TEXT NOT NULL, IRType TEXT NOT NULL, EffDate TEXT NOT NULL, PRIMARY KEY (PrdID, CyID, IRType, EffDate));

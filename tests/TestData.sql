@@ -21,8 +21,7 @@ INSERT INTO SAM_tPDC (BrID, PrdId, AcctID, ChqNo, ChqDate, ChqAmt) VALUES ('001'
 INSERT INTO CUS_tCusMst (CusID, BrID, CusName) VALUES ('C701', '001', 'Card holder'), ('C702', '001', 'Former card holder'), ('C703', '001', 'No card');
 INSERT INTO SAM_tProductMst (PrdID, PrdName) VALUES ('RD7', 'Recurring deposit');
 INSERT INTO DEP_tDepAcctMst (BrID, PrdID, AcctID, CusID) VALUES ('001', 'RD7', '7101', 'C701');
-INSERT INTO DEP_tDDCEntity (BrID, DDCNo, CusID, DDCJoinDt, DDCLeftDt, Status, VRDNo) VALUES
-    ('001', '7001', 'C701', '2026-01-05', NULL, 'L', '7101'), ('001', '7002', 'C702', '2025-03-01', '2026-06-30', 'C', '7101');
+INSERT INTO DEP_tDDCEntity (BrID, DDCNo, CusID, Status) VALUES ('001', '7001', 'C701', 'L'), ('001', '7002', 'C702', 'C');
 INSERT INTO DEP_tDDCUpLoad (BrID, DDCID, SLNo, UpLoadDt, PostDt) VALUES
     ('001', '7001', '1', '2026-12-16', NULL), ('001', '7001', '2', '2026-12-16', '2026-12-16'), ('001', '7001', '3', '2026-12-15', '2026-12-15');
 
