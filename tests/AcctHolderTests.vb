@@ -28,7 +28,7 @@ Public Class AcctHolderTests
     <Fact>
     Sub AuthKeysPassWithNothingStored()
         Dim r = New BL_Authorisedetails().FnKeyvaldtn("s1", Keys(Auth, "001", "FD5", "5002"))
-        Assert.Equal({"-1", ""}, {r(0), Msgs(r(1))})
+        AssertAnswer("", r)
     End Sub
 
     <Theory>
@@ -42,13 +42,13 @@ Public Class AcctHolderTests
     <Fact>
     Sub AuthGridPasses()
         Dim r = New BL_Authorisedetails().FnRecordValidation("s1", Keys(Auth, "001", "FD5", "5002", "GrdAuthDet_GrdXml", Holders("AuthID", "AuthAddress", "C502")))
-        Assert.Equal({"-1", ""}, {r(0), Msgs(r(1))})
+        AssertAnswer("", r)
     End Sub
 
     <Fact>
     Sub AuthViewFindsStoredSignatories()
         Dim r = New BL_Authorisedetails().FnViewvaldtn("s1", Keys(Auth, "001", "FD5", "5001"))
-        Assert.Equal({"-1", ""}, {r(0), Msgs(r(1))})
+        AssertAnswer("", r)
     End Sub
 
     <Fact>
@@ -60,7 +60,7 @@ Public Class AcctHolderTests
     <Fact>
     Sub JointViewFindsStoredHolders()
         Dim r = New BL_JointDetails().Fnviewvaldtn("s1", Keys(Jnt, "001", "FD5", "5001"))
-        Assert.Equal({"-1", ""}, {r(0), Msgs(r(1))})
+        AssertAnswer("", r)
     End Sub
 
     <Theory>
@@ -74,7 +74,7 @@ Public Class AcctHolderTests
     <Fact>
     Sub JointGridPasses()
         Dim r = New BL_JointDetails().FnRecordValidation("s1", Keys(Jnt, "001", "FD5", "5002", "GrdJointDet_GrdXml", Holders("JntHldrID", "JNADD", "C502")))
-        Assert.Equal({"-1", ""}, {r(0), Msgs(r(1))})
+        AssertAnswer("", r)
     End Sub
 
     <Fact>

@@ -24,11 +24,6 @@ Public Class AcctOpeningTests
         Return Grid(Enumerable.Repeat(Tbl("Row", "NominID=C401", "NomReln=" & strReln, "NomAddr=Addr", "DOB_DEP_tApplntNomneeDetl=" & strDOB), intCount).ToArray())
     End Function
 
-    Private Sub AssertAnswer(ByVal strMsgs As String, ByVal r() As String)
-        Assert.Equal(strMsgs, Msgs(r(1)))
-        Assert.Equal(If(strMsgs = "", "-1", "0"), r(0))
-    End Sub
-
     <Fact>
     Sub KeysOfAnOpenAccountPass()
         AssertAnswer("", New BL_FDAcctCreation().FnKeyvaldtn("s1", Keys("M", "001", "FD4", "4001")))

@@ -55,8 +55,7 @@ Public Class AcctStatusTests
     <Fact>
     Sub LedgerKeysPass()
         Dim r = Ledger({"BrID=001", "PrdID=RD6", "AcctID=6001", "InsGrpID=61"})
-        Assert.Equal("-1", r(0))
-        Assert.Equal("", Msgs(r(1)))
+        AssertAnswer("", r)
     End Sub
 
     ' Each message once, for its own key (the account is then not found either); a business XML
@@ -68,8 +67,7 @@ Public Class AcctStatusTests
     <InlineData("PrdID=RD6", "AcctID=6001", "InsGrpID=61", "")>
     Sub LedgerKeysAreChecked(ByVal strF1 As String, ByVal strF2 As String, ByVal strF3 As String, ByVal strMsgs As String)
         Dim r = Ledger({strF1, strF2, strF3})
-        Assert.Equal(If(strMsgs = "", "-1", "0"), r(0))
-        Assert.Equal(strMsgs, Msgs(r(1)))
+        AssertAnswer(strMsgs, r)
     End Sub
 
     <Fact>
@@ -88,8 +86,7 @@ Public Class AcctStatusTests
     <Fact>
     Sub DdcKeysPass()
         Dim r = New BL_ChangeDDCID().FnKeyFiledValdtion("s1", Ddc("M", "001", "6001", "61", "6501"))
-        Assert.Equal("-1", r(0))
-        Assert.Equal("", Msgs(r(1)))
+        AssertAnswer("", r)
     End Sub
 
     ' Branch rights first (a failed branch skips the record check); in V and M a ledger of the
@@ -102,8 +99,7 @@ Public Class AcctStatusTests
     <InlineData("N", "001", "6999", "M01", "")>
     Sub DdcKeysAreChecked(ByVal strTag As String, ByVal strBr As String, ByVal strDDCID As String, ByVal strMnu As String, ByVal strMsgs As String)
         Dim r = New BL_ChangeDDCID().FnKeyFiledValdtion("s1", Ddc(strTag, strBr, "6001", "61", strDDCID, strMnu))
-        Assert.Equal(If(strMsgs = "", "-1", "0"), r(0))
-        Assert.Equal(strMsgs, Msgs(r(1)))
+        AssertAnswer(strMsgs, r)
     End Sub
 
     ' The ledger is found by branch, product, account and group together.
@@ -113,8 +109,7 @@ Public Class AcctStatusTests
     <InlineData("6201", "61", "V002")>
     Sub DdcLedgerMustExist(ByVal strAcct As String, ByVal strGrp As String, ByVal strMsgs As String)
         Dim r = New BL_ChangeDDCID().FnRecordValdtion("s1", Ddc("M", "001", strAcct, strGrp, "6501"))
-        Assert.Equal(If(strMsgs = "", "-1", "0"), r(0))
-        Assert.Equal(strMsgs, Msgs(r(1)))
+        AssertAnswer(strMsgs, r)
     End Sub
 
 End Class

@@ -16,36 +16,31 @@ Public Class CertificateTests
     <Fact>
     Sub CertCancelPassesIssuedReceipt()
         Dim r = New BL_CertCancel().FnKeyvaldtn("s1", Cancel("N", "001", "3101"))
-        Assert.Equal("-1", r(0))
-        Assert.Equal("", Msgs(r(1)))
+        AssertAnswer("", r)
     End Sub
 
     <Fact>
     Sub CertStatusPassesValidKeys()
         Dim r = New BL_CertStatus().FnKeyvaldtn("s1", Cert("N", "001", "FD3", "3001", "301"))
-        Assert.Equal("-1", r(0))
-        Assert.Equal("", Msgs(r(1)))
+        AssertAnswer("", r)
     End Sub
 
     <Fact>
     Sub PrematurePassesValidKeys()
         Dim r = New BL_PREmeturetitycalculation().FnKeyvaldtn("s1", Cert("N", "001", "FD3", "3001", "301"))
-        Assert.Equal("-1", r(0))
-        Assert.Equal("", Msgs(r(1)))
+        AssertAnswer("", r)
     End Sub
 
     <Fact>
     Sub CertStatusPassesNewOriginal()
         Dim r = New BL_CertStatus().FnRecordValidation("s1", Cert("NC", "001", "FD3", "3003", "303"))
-        Assert.Equal("-1", r(0))
-        Assert.Equal("", Msgs(r(1)))
+        AssertAnswer("", r)
     End Sub
 
     <Fact>
     Sub PrematurePassesNewOriginal()
         Dim r = New BL_PREmeturetitycalculation().FnRecordValidation("s1", Cert("NC", "001", "FD3", "3003", "303"))
-        Assert.Equal("-1", r(0))
-        Assert.Equal("", Msgs(r(1)))
+        AssertAnswer("", r)
     End Sub
 
     ' New: the receipt form must have been issued to the branch; modify and view: the cancellation
@@ -78,8 +73,7 @@ Public Class CertificateTests
     Sub KeysAreCheckedTogether(ByVal strTag As String, ByVal strBr As String, ByVal strPrd As String, ByVal strAcct As String, ByVal strRid As String, ByVal strMsgs As String)
         For Each r In {New BL_CertStatus().FnKeyvaldtn("s1", Cert(strTag, strBr, strPrd, strAcct, strRid)),
                        New BL_PREmeturetitycalculation().FnKeyvaldtn("s1", Cert(strTag, strBr, strPrd, strAcct, strRid))}
-            Assert.Equal(If(strMsgs = "", "-1", "0"), r(0))
-            Assert.Equal(strMsgs, Msgs(r(1)))
+            AssertAnswer(strMsgs, r)
         Next
     End Sub
 
@@ -102,8 +96,7 @@ Public Class CertificateTests
     Sub RecordRules(ByVal strTag As String, ByVal strType As String, ByVal strAcct As String, ByVal strRid As String, ByVal strNo As String, ByVal strIssDt As String, ByVal strMsgs As String)
         Dim strReq As String = Cert(strTag, "001", "FD3", strAcct, strRid, strType, strNo, strIssDt)
         For Each r In {New BL_CertStatus().FnRecordValidation("s1", strReq), New BL_PREmeturetitycalculation().FnRecordValidation("s1", strReq)}
-            Assert.Equal(If(strMsgs = "", "-1", "0"), r(0))
-            Assert.Equal(strMsgs, Msgs(r(1)))
+            AssertAnswer(strMsgs, r)
         Next
     End Sub
 

@@ -19,8 +19,7 @@ Public Class ChequeTests
     Sub KeysAreCheckedTogether(ByVal strBr As String, ByVal strPrd As String, ByVal strAcct As String, ByVal strMnu As String, ByVal strMsgs As String)
         For Each r In {New BL_IssuePaymentChqDetls().FnKeyFiledValdtion("s1", Cheque(strBr, strPrd, strAcct, strMnu)),
                        New BL_StopPaymentChqDetls().FnKeyFiledValdtion("s1", Cheque(strBr, strPrd, strAcct, strMnu))}
-            Assert.Equal(If(strMsgs = "", "-1", "0"), r(0))
-            Assert.Equal(strMsgs, Msgs(r(1)))
+            AssertAnswer(strMsgs, r)
         Next
     End Sub
 

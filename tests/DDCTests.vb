@@ -18,44 +18,39 @@ Public Class DDCTests
         Return Req("N", Tbl("Dep_tDDCUpLoad", "BrID=" & strBr, "DDCID=" & strDDC, "SLNo=" & strSLNo), Ctl)
     End Function
 
-    Private Sub Check(ByVal r() As String, ByVal strMsgs As String)
-        Assert.Equal(If(strMsgs = "", "-1", "0"), r(0))
-        Assert.Equal(strMsgs, Msgs(r(1)))
-    End Sub
-
     <Fact>
     Sub EntryKeyPassesKnownCard()
-        Check(New BL_DDCEnty().FnKeyFiledValdtion("s1", Card("M", "001", "7001")), "")
+        AssertAnswer("", New BL_DDCEnty().FnKeyFiledValdtion("s1", Card("M", "001", "7001")))
     End Sub
 
     <Fact>
     Sub EntryRecordPassesNewCard()
-        Check(New BL_DDCEnty().FnRecordValdtion("s1", Entry("N", "C703", "7101", "16/12/2026", "", "L")), "")
+        AssertAnswer("", New BL_DDCEnty().FnRecordValdtion("s1", Entry("N", "C703", "7101", "16/12/2026", "", "L")))
     End Sub
 
     <Fact>
     Sub PostingKeyPasses()
-        Check(New BL_DDCPosting().FnKeyvaldtn("s1", Upload("001", "7001")), "")
+        AssertAnswer("", New BL_DDCPosting().FnKeyvaldtn("s1", Upload("001", "7001")))
     End Sub
 
     <Fact>
     Sub PostingFindsNoPosting()
-        Check(New BL_DDCPosting().FnChkExists("s1", Upload("001", "7001")), "")
+        AssertAnswer("", New BL_DDCPosting().FnChkExists("s1", Upload("001", "7001")))
     End Sub
 
     <Fact>
     Sub UpLoadKeyPasses()
-        Check(New BL_DDCUpLoad().FnKeyvaldtn("s1", Upload("001", "7001")), "")
+        AssertAnswer("", New BL_DDCUpLoad().FnKeyvaldtn("s1", Upload("001", "7001")))
     End Sub
 
     <Fact>
     Sub UpLoadFindsNoUpload()
-        Check(New BL_DDCUpLoad().FnChkExists("s1", Upload("001", "7001")), "")
+        AssertAnswer("", New BL_DDCUpLoad().FnChkExists("s1", Upload("001", "7001")))
     End Sub
 
     <Fact>
     Sub TextFileKeyPasses()
-        Check(New BL_DDCTxtFleGen().FnKeyvaldtn("s1", Card("E", "001", "7001")), "")
+        AssertAnswer("", New BL_DDCTxtFleGen().FnKeyvaldtn("s1", Card("E", "001", "7001")))
     End Sub
 
     ' Modes M and V need the card at that branch; a failed branch check skips the card check.
@@ -65,7 +60,7 @@ Public Class DDCTests
     <InlineData("M", "003", "7001", "V012")>
     <InlineData("N", "001", "7999", "")>
     Sub EntryKeyNeedsCardAtBranch(ByVal strTag As String, ByVal strBr As String, ByVal strDDC As String, ByVal strMsgs As String)
-        Check(New BL_DDCEnty().FnKeyFiledValdtion("s1", Card(strTag, strBr, strDDC)), strMsgs)
+        AssertAnswer(strMsgs, New BL_DDCEnty().FnKeyFiledValdtion("s1", Card(strTag, strBr, strDDC)))
     End Sub
 
     ' Customer, one live card a customer (the card being modified is the customer's own), left date
@@ -79,7 +74,7 @@ Public Class DDCTests
     <InlineData("N", "C703", "7999", "16/12/2026", "", "L", "V002")>
     <InlineData("M", "C702", "7101", "01/03/2025", "01/02/2025", "C", "V005")>
     Sub EntryRecordRules(ByVal strTag As String, ByVal strCus As String, ByVal strVRD As String, ByVal strJoin As String, ByVal strLeft As String, ByVal strStatus As String, ByVal strMsgs As String)
-        Check(New BL_DDCEnty().FnRecordValdtion("s1", Entry(strTag, strCus, strVRD, strJoin, strLeft, strStatus)), strMsgs)
+        AssertAnswer(strMsgs, New BL_DDCEnty().FnRecordValdtion("s1", Entry(strTag, strCus, strVRD, strJoin, strLeft, strStatus)))
     End Sub
 
     ' The three screens share one card check: a card must be live. Both failures are reported.
@@ -87,9 +82,9 @@ Public Class DDCTests
     <InlineData("003", "7999", "V025 V025")>
     <InlineData("001", "7002", "V025")>
     Sub BranchAndCardAreCheckedTogether(ByVal strBr As String, ByVal strDDC As String, ByVal strMsgs As String)
-        Check(New BL_DDCPosting().FnKeyvaldtn("s1", Upload(strBr, strDDC)), strMsgs)
-        Check(New BL_DDCUpLoad().FnKeyvaldtn("s1", Upload(strBr, strDDC)), strMsgs)
-        Check(New BL_DDCTxtFleGen().FnKeyvaldtn("s1", Card("E", strBr, strDDC)), strMsgs)
+        AssertAnswer(strMsgs, New BL_DDCPosting().FnKeyvaldtn("s1", Upload(strBr, strDDC)))
+        AssertAnswer(strMsgs, New BL_DDCUpLoad().FnKeyvaldtn("s1", Upload(strBr, strDDC)))
+        AssertAnswer(strMsgs, New BL_DDCTxtFleGen().FnKeyvaldtn("s1", Card("E", strBr, strDDC)))
     End Sub
 
     ' The text file screen checks only under tag E, and skips an empty card number.
@@ -98,7 +93,7 @@ Public Class DDCTests
     <InlineData("E", "003", "", "V025")>
     <InlineData("N", "003", "7999", "")>
     Sub TextFileChecksOnlyWhatIsGiven(ByVal strTag As String, ByVal strBr As String, ByVal strDDC As String, ByVal strMsgs As String)
-        Check(New BL_DDCTxtFleGen().FnKeyvaldtn("s1", Card(strTag, strBr, strDDC)), strMsgs)
+        AssertAnswer(strMsgs, New BL_DDCTxtFleGen().FnKeyvaldtn("s1", Card(strTag, strBr, strDDC)))
     End Sub
 
     ' Card 7001 at 001: serial 1 uploaded today, 2 uploaded and posted today, 3 both yesterday.
@@ -108,8 +103,8 @@ Public Class DDCTests
     <InlineData("001", "3", "", "")>
     <InlineData("002", "1", "", "")>
     Sub DuplicatesAreByBranchCardSerialAndDay(ByVal strBr As String, ByVal strSLNo As String, ByVal strUpLoadMsgs As String, ByVal strPostMsgs As String)
-        Check(New BL_DDCUpLoad().FnChkExists("s1", Upload(strBr, "7001", strSLNo)), strUpLoadMsgs)
-        Check(New BL_DDCPosting().FnChkExists("s1", Upload(strBr, "7001", strSLNo)), strPostMsgs)
+        AssertAnswer(strUpLoadMsgs, New BL_DDCUpLoad().FnChkExists("s1", Upload(strBr, "7001", strSLNo)))
+        AssertAnswer(strPostMsgs, New BL_DDCPosting().FnChkExists("s1", Upload(strBr, "7001", strSLNo)))
     End Sub
 
 End Class

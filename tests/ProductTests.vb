@@ -9,15 +9,13 @@ Public Class ProductTests
     <Fact>
     Sub KeyValidationPassesNewProduct()
         Dim r = New BL_ProductEntity().FnKeyvaldtn("s1", Product("N", "NEW8"))
-        Assert.Equal("-1", r(0))
-        Assert.Equal("", Msgs(r(1)))
+        AssertAnswer("", r)
     End Sub
 
     <Fact>
     Sub RecordValidationPassesValidProduct()
         Dim r = New BL_ProductEntity().FnRecordValidation("s1", Product("N", "NEW8"))
-        Assert.Equal("-1", r(0))
-        Assert.Equal("", Msgs(r(1)))
+        AssertAnswer("", r)
     End Sub
 
     ' A new id must be unused; modify and view need a stored product.
@@ -27,8 +25,7 @@ Public Class ProductTests
     <InlineData("V", "XX8", "V002")>
     Sub KeyValidationByMode(ByVal strMode As String, ByVal strPrd As String, ByVal strMsgs As String)
         Dim r = New BL_ProductEntity().FnKeyvaldtn("s1", Product(strMode, strPrd))
-        Assert.Equal(If(strMsgs = "", "-1", "0"), r(0))
-        Assert.Equal(strMsgs, Msgs(r(1)))
+        AssertAnswer(strMsgs, r)
     End Sub
 
     ' The short description may not be another product's (in M the product's own is allowed).
@@ -45,8 +42,7 @@ Public Class ProductTests
     Sub RecordRules(ByVal strMode As String, ByVal strPrd As String, ByVal strDesc As String, ByVal strTopLvl As String,
                     ByVal strIntParam As String, ByVal strMin As String, ByVal strMax As String, ByVal strMsgs As String)
         Dim r = New BL_ProductEntity().FnRecordValidation("s1", Product(strMode, strPrd, strDesc, strTopLvl, strIntParam, strMin, strMax))
-        Assert.Equal(If(strMsgs = "", "-1", "0"), r(0))
-        Assert.Equal(strMsgs, Msgs(r(1)))
+        AssertAnswer(strMsgs, r)
     End Sub
 
 End Class

@@ -4,11 +4,6 @@ Public Class RenewalTests
         Return Req(strOpr, Tbl("DEP_tDepAcctMst", "BrID=001", "PrdID=FD4"), Tbl("TBLCONTROL", "OldAcctID=" & strOldAcct))
     End Function
 
-    Private Sub AssertAnswer(ByVal strMsgs As String, ByVal r() As String)
-        Assert.Equal(strMsgs, Msgs(r(1)))
-        Assert.Equal(If(strMsgs = "", "-1", "0"), r(0))
-    End Sub
-
     <Fact>
     Sub MaturedAccountMayBeRenewed()
         AssertAnswer("", New BL_RenewalDetails().FnKeyvaldtn("s1", Renewal("N", "4001")))

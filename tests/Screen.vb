@@ -33,6 +33,12 @@ Public Module Screen
         Return "<ROOT>" & String.Concat(strRows) & "</ROOT>"
     End Function
 
+    ''' <summary>The answer's status: "-1" with no messages, else "0" with these message ids.</summary>
+    Public Sub AssertAnswer(ByVal strMsgs As String, ByVal r() As String)
+        Assert.Equal(strMsgs, Msgs(r(1)))
+        Assert.Equal(If(strMsgs = "", "-1", "0"), r(0))
+    End Sub
+
     ''' <summary>The ids of the reply's messages, in order.</summary>
     Public Function Msgs(ByVal strReply As String) As String
         Return String.Join(" ", XElement.Parse(strReply).Descendants("MESSAGE").Select(Function(m) CStr(m.Attribute("ID"))))

@@ -14,8 +14,7 @@ Public Class SlabTests
     End Function
 
     Private Sub Check(ByVal r As String(), ByVal strMsgs As String, Optional ByVal strTask As String = "")
-        Assert.Equal(If(strMsgs = "", "-1", "0"), r(0))
-        Assert.Equal(strMsgs, Msgs(r(1)))
+        AssertAnswer(strMsgs, r)
         Assert.Equal(strTask, XElement.Parse(r(1)).Element("ENTITY").Element("evTaskName").Value)
     End Sub
 
