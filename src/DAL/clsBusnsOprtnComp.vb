@@ -4,6 +4,7 @@
 Public Class clsBusnsOprtnComp
 
     Private objWELNONO As New DAL_WELNONO.clsWELNONO
+    Private objTTDev As New WELNONOFRW.FRW.TTDeveloper.StrManip
 
     ''' <summary>
     ''' The header: one row holding the fields strKeyList names (comma separated), taken from the first
@@ -12,8 +13,7 @@ Public Class clsBusnsOprtnComp
     ''' </summary>
     Public Function FnGenHdrDetails(ByVal struniqueid As String, ByVal strBsnsXML As String, ByVal strKeyList As String, ByVal strOprBrID As String,
                                     ByVal strArg1 As String, ByVal strArg2 As String, ByVal strArg3 As String) As String
-        Dim dsBsns As New DataSet
-        dsBsns.ReadXml(New IO.StringReader(strBsnsXML))
+        Dim dsBsns As DataSet = objTTDev.FnXMLToDS(strBsnsXML)
         Dim rowBsns As DataRow = dsBsns.Tables(0).Rows(0)
         Dim dtHdr As New DataTable(dsBsns.Tables(0).TableName)
         Dim rowHdr As DataRow = dtHdr.NewRow()

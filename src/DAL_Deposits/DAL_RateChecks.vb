@@ -7,6 +7,7 @@ Namespace DAL_Deposits
     Public MustInherit Class DAL_RateChecks
 
         Protected objWELNONO As New DAL_WELNONO.clsWELNONO
+        Private objTTDev As New WELNONOFRW.FRW.TTDeveloper.StrManip
         Private objBLVldn As New clsBLBusnValidation
 
         ' The grid's slab id columns and the slab type each must name.
@@ -24,8 +25,7 @@ Namespace DAL_Deposits
         ''' </summary>
         Public Function FuncIsValidslab(ByVal struniqueid As String, ByVal strGridXml As String) As String()
             Dim dtErr As DataTable = objWELNONO.FnNewErrTable()
-            Dim dsGrid As New DataSet
-            If strGridXml <> "" Then dsGrid.ReadXml(New IO.StringReader(strGridXml))
+            Dim dsGrid As DataSet = objTTDev.FnXMLToDS(strGridXml)
             If dsGrid.Tables.Count = 0 Then Return New String() {"-1", ""}
             Dim setSeen As New HashSet(Of String)
             For Each row As DataRow In dsGrid.Tables(0).Rows

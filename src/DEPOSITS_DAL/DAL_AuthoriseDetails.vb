@@ -6,6 +6,7 @@ Namespace DEPOSITS_DAL
     Public Class DAL_AuthoriseDetails
 
         Private objWELNONO As New DAL_WELNONO.clsWELNONO
+        Private objTTDev As New WELNONOFRW.FRW.TTDeveloper.StrManip
         Private objBLVldn As New clsBLBusnValidation
 
         ' The grid columns that hold a customer id: a signatory's (AuthID) or a joint holder's (JntHldrID).
@@ -49,8 +50,7 @@ Namespace DEPOSITS_DAL
         ''' </summary>
         Public Function FnChkCusID(ByVal struniqueid As String, ByVal strGridXML As String) As String()
             Dim dtErr As DataTable = objWELNONO.FnNewErrTable()
-            Dim dsGrid As New DataSet
-            If strGridXML <> "" Then dsGrid.ReadXml(New IO.StringReader(strGridXML))
+            Dim dsGrid As DataSet = objTTDev.FnXMLToDS(strGridXML)
             For Each dtGrid As DataTable In dsGrid.Tables
                 For Each strCol As String In arrCusCols.Where(Function(c) dtGrid.Columns.Contains(c))
                     For Each row As DataRow In dtGrid.Rows

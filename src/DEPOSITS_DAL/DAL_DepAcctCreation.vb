@@ -6,6 +6,7 @@ Namespace DEPOSITS_DAL
     Public Class DAL_DepAcctCreation
 
         Private objWELNONO As New DAL_WELNONO.clsWELNONO
+        Private objTTDev As New WELNONOFRW.FRW.TTDeveloper.StrManip
         Private objBLVldn As New clsBLBusnValidation
 
         ''' <summary>The product's name, "" when it is not found.</summary>
@@ -89,8 +90,7 @@ Namespace DEPOSITS_DAL
         ''' (V002, NomReln, the value) per unknown relation, else (0) "-1".
         ''' </summary>
         Public Function FnChkReln(ByVal struniqueid As String, ByVal strGrdXML As String) As String()
-            Dim dsGrd As New DataSet
-            dsGrd.ReadXml(New IO.StringReader(strGrdXML))
+            Dim dsGrd As DataSet = objTTDev.FnXMLToDS(strGrdXML)
             Dim dtErr As DataTable = objWELNONO.FnNewErrTable()
             If dsGrd.Tables.Count > 0 Then
                 For Each row As DataRow In dsGrd.Tables(0).Rows

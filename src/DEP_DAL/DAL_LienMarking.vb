@@ -6,6 +6,7 @@ Namespace DEP_DAL
     Public Class DAL_LienMarking
 
         Private objWELNONO As New DAL_WELNONO.clsWELNONO
+        Private objTTDev As New WELNONOFRW.FRW.TTDeveloper.StrManip
         Private objBLVldn As New clsDALBusnValidation
         Private Shared ReadOnly Cinfo As New CultureInfo("hi-IN", True)
 
@@ -38,8 +39,7 @@ Namespace DEP_DAL
         ''' </summary>
         Public Function FNchkLienDetails(ByVal struniqueid As String, ByVal strGridXML As String, ByVal strGroupID As String) As String()
             Dim dtErr As DataTable = objWELNONO.FnNewErrTable()
-            Dim dsGrid As New DataSet
-            If strGridXML <> "" Then dsGrid.ReadXml(New IO.StringReader(strGridXML))
+            Dim dsGrid As DataSet = objTTDev.FnXMLToDS(strGridXML)
             For Each dtGrid As DataTable In dsGrid.Tables
                 For Each row As DataRow In dtGrid.Rows
                     Dim dblAmt As Double, dtLien As Date
