@@ -20,7 +20,7 @@ CREATE TABLE SAM_tSlabInfo (SlabID TEXT PRIMARY KEY, SlabType TEXT NOT NULL,
     LowerLmtYrs INTEGER, LowerLmtMns INTEGER, LowerLmtDays INTEGER, UpperLmtYrs INTEGER, UpperLmtMns INTEGER, UpperLmtDays INTEGER,
     LowerLimitAmt REAL, UpperLimitAmt REAL, LowerLimitPerc REAL, UpperLimitPerc REAL);
 
--- Direct-debit cards (DDC) held by customers. Status: L live.
+-- Direct-debit cards (DDC) held by customers. Status: L or Live, live.
 CREATE TABLE DEP_tDDCEntity (BrID TEXT NOT NULL, DDCNo TEXT PRIMARY KEY, CusID TEXT NOT NULL, Status TEXT NOT NULL DEFAULT 'L');
 
 -- Rates and charges set per product (interest rates, refinance rates, special rates, charges), and post-dated cheques.

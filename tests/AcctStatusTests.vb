@@ -70,14 +70,15 @@ Public Class AcctStatusTests
         AssertAnswer(strMsgs, r)
     End Sub
 
+    ' Dates are day first, so a day above 12 is read too.
     <Fact>
     Sub MaturedDepositFails()
-        Assert.Equal("0", Maturity("01/01/2020", "")(0))
+        Assert.Equal("0", Maturity("20/11/2026", "")(0))
     End Sub
 
     ' Only a request with no menu id is checked for maturity.
     <Theory>
-    <InlineData("01/01/2099", "")>
+    <InlineData("31/03/2099", "")>
     <InlineData("01/01/2020", "M01")>
     Sub MaturityPasses(ByVal strMatDt As String, ByVal strMnu As String)
         Assert.Equal("-1", Maturity(strMatDt, strMnu)(0))

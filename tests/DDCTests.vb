@@ -87,6 +87,13 @@ Public Class DDCTests
         AssertAnswer(strMsgs, New BL_DDCTxtFleGen().FnKeyvaldtn("s1", Card("E", strBr, strDDC)))
     End Sub
 
+    ' A card stored with status Live is live, for the shared card check and for the one card a customer.
+    <Fact>
+    Sub CardStoredAsLiveIsLive()
+        AssertAnswer("", New BL_DDCPosting().FnKeyvaldtn("s1", Upload("001", "7003")))
+        AssertAnswer("V023", New BL_DDCEnty().FnRecordValdtion("s1", Entry("N", "C704", "7101", "16/12/2026", "", "L")))
+    End Sub
+
     ' The text file screen checks only under tag E, and skips an empty card number.
     <Theory>
     <InlineData("E", "001", "", "")>

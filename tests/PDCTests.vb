@@ -14,11 +14,13 @@ Public Class PDCTests
         Assert.Equal({"900001 16/01/2027", "900002 16/02/2027"}, rows)
     End Sub
 
-    ' Branch by the rights rule (001 may work on 002 for M01); an unknown product skips the account check.
+    ' Branch by the rights rule (001 may work on 002 for M01), its message kept when the account has
+    ' cheques (9302); an unknown product skips the account check.
     <Theory>
     <InlineData("001", "FD9", "9002", "-1", "")>
     <InlineData("002", "FD9", "9201", "-1", "")>
     <InlineData("003", "FD9", "9301", "0", "V025")>
+    <InlineData("003", "FD9", "9302", "0", "V025")>
     <InlineData("001", "XX9", "9002", "0", "V002")>
     <InlineData("001", "FD9", "9999", "0", "V002")>
     Sub KeysAreChecked(ByVal strBr As String, ByVal strPrd As String, ByVal strAcct As String, ByVal strStatus As String, ByVal strMsgs As String)

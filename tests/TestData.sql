@@ -14,14 +14,15 @@ INSERT INTO SAM_tSplRateMst (SplRateID) VALUES ('SR91'), ('SR92');
 INSERT INTO SAM_tPrdSPLRates (PrdID, SplRateID, EffDate) VALUES ('FD9', 'SR91', '2027-01-20');
 INSERT INTO SAM_tChrgMst (ChrgID) VALUES ('CH91'), ('CH92');
 INSERT INTO SAM_tPrdChrgHdr (PrdID, CyID, ChrgID) VALUES ('FD9', 'INR', 'CH91');
-INSERT INTO DEP_tDepAcctMst (BrID, PrdID, AcctID) VALUES ('001', 'FD9', '9001'), ('001', 'FD9', '9002'), ('002', 'FD9', '9201'), ('003', 'FD9', '9301');
-INSERT INTO SAM_tPDC (BrID, PrdId, AcctID, ChqNo, ChqDate, ChqAmt) VALUES ('001', 'FD9', '9001', '900002', '2027-02-16', 5000), ('001', 'FD9', '9001', '900001', '2027-01-16', 5000);
+INSERT INTO DEP_tDepAcctMst (BrID, PrdID, AcctID) VALUES ('001', 'FD9', '9001'), ('001', 'FD9', '9002'), ('002', 'FD9', '9201'), ('003', 'FD9', '9301'), ('003', 'FD9', '9302');
+INSERT INTO SAM_tPDC (BrID, PrdId, AcctID, ChqNo, ChqDate, ChqAmt) VALUES ('001', 'FD9', '9001', '900002', '2027-02-16', 5000), ('001', 'FD9', '9001', '900001', '2027-01-16', 5000),
+    ('003', 'FD9', '9302', '930001', '2027-03-16', 5000);
 
--- Issue 7: direct-debit cards (7001 live, 7002 left), the VRD account 7101, uploads and postings of card 7001.
-INSERT INTO CUS_tCusMst (CusID, BrID, CusName) VALUES ('C701', '001', 'Card holder'), ('C702', '001', 'Former card holder'), ('C703', '001', 'No card');
+-- Issue 7: direct-debit cards (7001 live, 7002 left, 7003 stored as Live), the VRD account 7101, uploads and postings of card 7001.
+INSERT INTO CUS_tCusMst (CusID, BrID, CusName) VALUES ('C701', '001', 'Card holder'), ('C702', '001', 'Former card holder'), ('C703', '001', 'No card'), ('C704', '001', 'Live card holder');
 INSERT INTO SAM_tProductMst (PrdID, PrdName) VALUES ('RD7', 'Recurring deposit');
 INSERT INTO DEP_tDepAcctMst (BrID, PrdID, AcctID, CusID) VALUES ('001', 'RD7', '7101', 'C701');
-INSERT INTO DEP_tDDCEntity (BrID, DDCNo, CusID, Status) VALUES ('001', '7001', 'C701', 'L'), ('001', '7002', 'C702', 'C');
+INSERT INTO DEP_tDDCEntity (BrID, DDCNo, CusID, Status) VALUES ('001', '7001', 'C701', 'L'), ('001', '7002', 'C702', 'C'), ('001', '7003', 'C704', 'Live');
 INSERT INTO DEP_tDDCUpLoad (BrID, DDCID, SLNo, UpLoadDt, PostDt) VALUES
     ('001', '7001', '1', '2026-12-16', NULL), ('001', '7001', '2', '2026-12-16', '2026-12-16'), ('001', '7001', '3', '2026-12-15', '2026-12-15');
 

@@ -120,10 +120,11 @@ Namespace BL_Deposits
                         End If
                     End If
                 End If
-                ' Runs even after field failures and replaces the whole StrLclRet array.
+                ' Runs even after field failures and replaces the whole StrLclRet array; its rows go
+                ' into the answer only when the field checks passed.
                 StrLclRet = objDAL.FnchkFlds(strunqid, Brid, acctid, prdid)
                 If StrLclRet(0) = 1 Then
-                    StrRet(1) = StrLclRet(1)
+                    If strretval = "-1" Then StrRet(1) = StrLclRet(1)
                     intretval = 1
                 Else
                     intretval = "-1"

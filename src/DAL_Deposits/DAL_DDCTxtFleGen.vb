@@ -10,7 +10,7 @@ Namespace DAL_Deposits
         ''' <summary>(0) "1" and the card's XML when the card is live, else (0) "0".</summary>
         Public Function FunDDCNoChk(ByVal struniqueid As String, ByVal strDDCID As String) As String()
             Return objWELNONO.FnAnswer(objWELNONO.FnGetTable("DEP_tDDCEntity",
-                "SELECT BrID, DDCNo, CusID FROM DEP_tDDCEntity WHERE DDCNo = @p0 AND Status = 'L'", strDDCID), "1", "0")
+                "SELECT BrID, DDCNo, CusID FROM DEP_tDDCEntity WHERE DDCNo = @p0 AND Status IN ('L', 'Live')", strDDCID), "1", "0")
         End Function
 
     End Class

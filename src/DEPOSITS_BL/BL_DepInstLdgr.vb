@@ -19,6 +19,7 @@ Public Class BL_DepInstLdgr
     Dim objBLVldn As New clsBLBusnValidation
     Dim objTDll As New WELNONOFRW.FRW.TTDeveloper.StrManip
     Dim objBsnscmp As New clsBusnsOprtnComp
+    Dim Cinfo As New System.Globalization.CultureInfo("hi-IN", True)
 
     Public Property ScrXmlSchema() As String
         Get
@@ -94,7 +95,7 @@ Public Class BL_DepInstLdgr
                     ' The date is compared with the server's current date, not the business date
                     ' in strBusnDt. The comparison is strict, so a deposit maturing today still
                     ' passes and one that matured yesterday fails.
-                    If Convert.ToDateTime(dsDep.Tables(0).Rows(0).Item("MatDt")) < Date.Today Then StrLclRet(0) = "0"
+                    If Convert.ToDateTime(dsDep.Tables(0).Rows(0).Item("MatDt"), Cinfo) < Date.Today Then StrLclRet(0) = "0"
                 End If
                 If StrLclRet(0) = "0" Then IntResult = 0
                 '* ======================================================================================

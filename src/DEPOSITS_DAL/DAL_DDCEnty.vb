@@ -33,7 +33,7 @@ Namespace DEPOSITS_DAL
         Public Function FnchkCustomer(ByVal struniqueid As String, ByVal strBrID As String, ByVal strCusID As String, ByVal strMode As String) As String()
             If strMode <> "N" Then Return New String() {"0", ""}
             Return objWELNONO.FnAnswer(objWELNONO.FnGetTable("DEP_tDDCEntity",
-                "SELECT BrID, DDCNo, CusID FROM DEP_tDDCEntity WHERE BrID = @p0 AND CusID = @p1 AND Status = 'L'", strBrID, strCusID), "1", "0")
+                "SELECT BrID, DDCNo, CusID FROM DEP_tDDCEntity WHERE BrID = @p0 AND CusID = @p1 AND Status IN ('L', 'Live')", strBrID, strCusID), "1", "0")
         End Function
 
     End Class
