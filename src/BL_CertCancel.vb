@@ -115,15 +115,15 @@ Public Class BL_CertCancel
                     strvalresult(0) = "0"
                 End If
             End If
-            ' When the record is found, the DAL array is returned as it is. The reply XML is not
-            ' rebuilt, and messages gathered above are not included.
+            ' When the record is found and the branch passed, the DAL array is returned as it is.
+            ' The reply XML is not rebuilt.
             If strOPRTN = "M" Then
                 strerror = objdal.FnChkRecords(struniqueid, BrID, AcctId, ReceiptNo, ChqNo)
                 If strerror(0) = "0" Then
                     strerrmsg = objxml.FuncAppendMessage(strerrmsg, "V017", "Validation", objttdev.FNReadResource("V017", strLang, "MSG"), "")
                     strerror(1) = strerrmsg
                     strvalresult(0) = "0"
-                Else
+                ElseIf strvalresult(0) <> "0" Then
                     Return strerror
                 End If
             ElseIf strOPRTN = "V" Then
@@ -132,7 +132,7 @@ Public Class BL_CertCancel
                     strerrmsg = objxml.FuncAppendMessage(strerrmsg, "V017", "Validation", objttdev.FNReadResource("V017", strLang, "MSG"), "")
                     strerror(1) = strerrmsg
                     strvalresult(0) = "0"
-                Else
+                ElseIf strvalresult(0) <> "0" Then
                     Return strerror
                 End If
             End If

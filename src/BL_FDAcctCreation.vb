@@ -231,7 +231,7 @@ Public Class BL_FDAcctCreation
             Dim dssn1 As New DataSet()
             Dim strMinIntDev, strMaxIntDev As Double
             Dim strIntDev As String
-            Dim strIntDevPer, RowsCount, SnRowcnt, RowsCount1 As Integer
+            Dim strIntDevPer As String, RowsCount, SnRowcnt, RowsCount1 As Integer
             Dim StrRet(2), okBranch(2), strOprtnTag, strBrid As String
             Dim strcusID, strAccTyp, strBrname, StrSnXml As String
             Dim strGuardID, strGDOB As String
@@ -448,10 +448,9 @@ Public Class BL_FDAcctCreation
                         End If
                         dsXml = ds.Copy
                         dsXml = dssn.Copy
-                        ' Entity escapes left by FnDSToXML are turned back into literal
-                        ' characters. For example, "&lt;" becomes "<" and "&amp;quot;" becomes a
-                        ' double quote.
-                        structXMl = Replace(Replace(Replace(Replace(Replace(objttdev.FnDSToXML(dsXml), "&lt;", "<"), "&gt;", ">"), "&amp;quot;", """"), "&amp;lt;", "<"), "&amp;gt;&amp;#xD;&amp;#xA;", ">")
+                        ' The grid goes as FnDSToXML writes it, so text in a cell stays escaped
+                        ' and is read back as text.
+                        structXMl = objttdev.FnDSToXML(dsXml)
 
                         strReslReln = objdal.FnChkReln(struniqueid, structXMl)
                         ' An answer of "0" comes with one row per problem. Each row adds its
@@ -496,8 +495,8 @@ Public Class BL_FDAcctCreation
 
                 End If
             End If
-            ' strIntDevPer holds an Integer conversion of IntDevPerc. The comparisons below read
-            ' the field again through CDbl, so fractions such as 1.5 count there.
+            ' strIntDevPer holds IntDevPerc as entered, blank when there is no deviation. The
+            ' comparisons below read the field again through CDbl, so fractions such as 1.5 count.
             strIntDev = ds.Tables("DEP_tDepAcctMst").Rows(0)("IntDev")
             strIntDevPer = ds.Tables("DEP_tDepAcctMst").Rows(0)("IntDevPerc")
             strIntDevRes = objdal.FnGetIntdev(struniqueid, strPrdId)
@@ -651,6 +650,7 @@ Public Class BL_FDAcctCreation
             End If
 
             StrRet(1) = strerrmsg
+            StrRet(1) = objxml.FuncSetXMLString(colResult, dsXml, strerrmsg)
             Return StrRet
         Catch
             Throw

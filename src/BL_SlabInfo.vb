@@ -150,10 +150,8 @@ Public Class BL_SlabInfo
                         objBSyGen.FnChngEntColValues(ColnEntVar, "evTaskName", "Show Amount")
                     End If
                 End If
-                ' CInt uses banker's rounding: 1000.5 becomes 1000 and 1001.5 becomes 1002. Any
-                ' value outside the Int32 range throws OverflowException, and the Catch rethrows
-                ' it. The overlap check above receives the unrounded values through CStr.
-                SlabId1 = objDAL.FnSAM_sChkSlabAmount(strUnqID, CInt(HghLimit), CInt(LowLimit))
+                ' The bounds go to the DAL as entered, fractions and large amounts alike.
+                SlabId1 = objDAL.FnSAM_sChkSlabAmount(strUnqID, HghLimit, LowLimit)
                 ' This call returns "-1" when nothing conflicts. The overlap call returns "" when
                 ' it finds a conflict. The two calls use opposite sentinels.
                 If SlabId1 <> "-1" Then
@@ -199,9 +197,8 @@ Public Class BL_SlabInfo
                         objBSyGen.FnChngEntColValues(ColnEntVar, "evTaskName", "Show percentage")
                     End If
                 End If
-                ' CInt drops the fractions, so 12.5 becomes 12 and 13.5 becomes 14 before the DAL
-                ' check. Close fractional slabs can therefore reach it as equal integers.
-                SlabId1 = objDAL.FnSAM_sChkSlabPercentage(strUnqID, CInt(HghLimit), CInt(LowLimit))
+                ' The bounds go to the DAL as entered, fractions included.
+                SlabId1 = objDAL.FnSAM_sChkSlabPercentage(strUnqID, HghLimit, LowLimit)
                 If SlabId1 <> "-1" Then
                     StrLclRet(0) = "0"
                     StrErrMsg = objXMLMsg.FuncAppendMessage(StrErrMsg, "V026", "Validation", objTTDepr.FNReadResource("V026", strLang, "MSG"), "")
@@ -251,33 +248,31 @@ Public Class BL_SlabInfo
                 Dim MHghLimit As Integer = CInt(dsOM.Tables("SAM_tSlabInfo").Rows(0).Item("UpperLmtMns"))
                 Dim DHghLimit As Integer = CInt(dsOM.Tables("SAM_tSlabInfo").Rows(0).Item("UpperLmtDays"))
                 Dim DLowLimit As Integer = CInt(dsOM.Tables("SAM_tSlabInfo").Rows(0).Item("LowerLmtDays"))
-                ' Each unit is checked on its own, and its lower bound must be strictly below its
-                ' upper bound. For example, 0–1 years with 0–0 months is flagged on the months
-                ' line. An all-zero duration fails all three checks, so it appends V008 three
-                ' times.
-                If YLowLimit >= YHghLimit Then
+                ' The lower bound must be strictly below the upper bound, years first, then months
+                ' when the years are equal, then days. For example, 1 year to 2 years with 0 months
+                ' and 0 days passes. An all-zero duration fails on the days line, with one V008.
+                If YLowLimit > YHghLimit Then
                     StrLclRet(0) = "0"
                     StrErrMsg = objXMLMsg.FuncAppendMessage(StrErrMsg, "V008", "Validation", objTTDepr.FNReadResource("V008", strLang, "MSG"), "")
                     objBSyGen.FnChngEntColValues(ColnEntVar, "evTaskName", "show duration")
                 End If
-                If MLowLimit >= MHghLimit Then
+                If YLowLimit = YHghLimit And MLowLimit > MHghLimit Then
                     StrLclRet(0) = "0"
                     StrErrMsg = objXMLMsg.FuncAppendMessage(StrErrMsg, "V008", "Validation", objTTDepr.FNReadResource("V008", strLang, "MSG"), "")
                     objBSyGen.FnChngEntColValues(ColnEntVar, "evTaskName", "show duration")
                 End If
-                If DLowLimit >= DHghLimit Then
+                If YLowLimit = YHghLimit And MLowLimit = MHghLimit And DLowLimit >= DHghLimit Then
                     StrLclRet(0) = "0"
                     StrErrMsg = objXMLMsg.FuncAppendMessage(StrErrMsg, "V008", "Validation", objTTDepr.FNReadResource("V008", strLang, "MSG"), "")
                     objBSyGen.FnChngEntColValues(ColnEntVar, "evTaskName", "show duration")
                 End If
 
             ElseIf strSlabType = "Amount" Then
-                ' Unlike FnRecordValdtion, this method converts with CInt, so fractions are
-                ' rounded before the comparison. For example, an upper limit of 10.4 and a lower
-                ' limit of 10.2 both become 10 and are flagged. There is no both-zero exemption
+                ' As in FnRecordValdtion, the bounds are compared as entered, so an upper limit
+                ' of 10.4 with a lower limit of 10.2 passes. There is no both-zero exemption
                 ' here, so upper 0 with lower 0 is flagged.
-                Dim LowLimit As Integer = CInt(dsOM.Tables("SAM_tSlabInfo").Rows(0).Item("UpperLimitAmt"))
-                Dim HghLimit As Integer = CInt(dsOM.Tables("SAM_tSlabInfo").Rows(0).Item("LowerLimitAmt"))
+                Dim LowLimit As Double = CDbl(dsOM.Tables("SAM_tSlabInfo").Rows(0).Item("UpperLimitAmt"))
+                Dim HghLimit As Double = CDbl(dsOM.Tables("SAM_tSlabInfo").Rows(0).Item("LowerLimitAmt"))
                 If LowLimit <= HghLimit Then
 
                     StrLclRet(0) = "0"
@@ -285,8 +280,8 @@ Public Class BL_SlabInfo
                     objBSyGen.FnChngEntColValues(ColnEntVar, "evTaskName", "Show Amount")
                 End If
             ElseIf strSlabType = "Percentage" Then
-                Dim LowLimit As Integer = CInt(dsOM.Tables("SAM_tSlabInfo").Rows(0).Item("UpperLimitPerc"))
-                Dim HghLimit As Integer = CInt(dsOM.Tables("SAM_tSlabInfo").Rows(0).Item("LowerLimitPerc"))
+                Dim LowLimit As Double = CDbl(dsOM.Tables("SAM_tSlabInfo").Rows(0).Item("UpperLimitPerc"))
+                Dim HghLimit As Double = CDbl(dsOM.Tables("SAM_tSlabInfo").Rows(0).Item("LowerLimitPerc"))
                 If LowLimit <= HghLimit Then
                     StrLclRet(0) = "0"
                     StrErrMsg = objXMLMsg.FuncAppendMessage(StrErrMsg, "V008", "Validation", objTTDepr.FNReadResource("V008", strLang, "MSG"), "")
@@ -361,7 +356,7 @@ Public Class BL_SlabInfo
                         objBSyGen.FnChngEntColValues(ColnEntVar, "evTaskName", "Show Amount")
                     End If
                 End If
-                SlabId1 = objDAL.FnSAM_sChkSlabAmount(strUnqID, CInt(HghLimit), CInt(LowLimit))
+                SlabId1 = objDAL.FnSAM_sChkSlabAmount(strUnqID, HghLimit, LowLimit)
                 If SlabId1 <> "-1" Then
                     StrLclRet(0) = "0"
                     StrErrMsg = objXMLMsg.FuncAppendMessage(StrErrMsg, "V026", "Validation", objTTDepr.FNReadResource("V026", strLang, "MSG"), "")
@@ -399,7 +394,7 @@ Public Class BL_SlabInfo
                         objBSyGen.FnChngEntColValues(ColnEntVar, "evTaskName", "Show percentage")
                     End If
                 End If
-                SlabId1 = objDAL.FnSAM_sChkSlabPercentage(strUnqID, CInt(HghLimit), CInt(LowLimit))
+                SlabId1 = objDAL.FnSAM_sChkSlabPercentage(strUnqID, HghLimit, LowLimit)
                 If SlabId1 <> "-1" Then
                     StrLclRet(0) = "0"
                     StrErrMsg = objXMLMsg.FuncAppendMessage(StrErrMsg, "V026", "Validation", objTTDepr.FNReadResource("V026", strLang, "MSG"), "")

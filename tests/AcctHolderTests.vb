@@ -91,6 +91,26 @@ Public Class AcctHolderTests
         Assert.Contains(">Amount is not valid -5<", r(1))
     End Sub
 
+    ' Text in a grid cell is read as text, angle brackets and all.
+    <Fact>
+    Sub GridTextWithBracketsIsText()
+        Dim strName As String = "Name=Rao <Jr>"
+        AssertAnswer("", New BL_Authorisedetails().FnRecordValidation("s1", Keys(Auth, "001", "FD5", "5002", "GrdAuthDet_GrdXml", {Tbl("Row", "AuthID=C502", "AuthAddress=Pune", strName)})))
+        AssertAnswer("", New BL_JointDetails().FnRecordValidation("s1", Keys(Jnt, "001", "FD5", "5002", "GrdJointDet_GrdXml", {Tbl("Row", "JntHldrID=C502", "JNADD=Pune", strName)})))
+        Dim r = New BL_LienMarking().FnRecordValidation("s1", Keys(Lien, "001", "FD5", "5002", "GrdLienDetails_GrdXml", {Tbl("Row", "LienRefNo=L502", "LienAmt=25000", "LienDt=10/12/2026", strName)}), "DEP")
+        Assert.Equal("-1", r(0))
+    End Sub
+
+    ' One screen instance serves call after call: an earlier failure does not fail valid keys.
+    <Fact>
+    Sub AnEarlierFailureDoesNotStay()
+        Dim objAuth As New BL_Authorisedetails, objJnt As New BL_JointDetails
+        objAuth.FnKeyvaldtn("s1", Keys(Auth, "003", "XX9", "9999"))
+        AssertAnswer("", objAuth.FnKeyvaldtn("s1", Keys(Auth, "001", "FD5", "5002")))
+        objJnt.FnKeyvaldtn("s1", Keys(Jnt, "001", "FD5", "5003"))
+        Assert.Equal("1", objJnt.FnKeyvaldtn("s1", Keys(Jnt, "001", "FD5", "5001"))(0))
+    End Sub
+
     ' Stored signatories give 1; an account that takes none adds V085, and so does one that is missing.
     <Theory>
     <InlineData("001", "FD5", "5001", "1", "")>

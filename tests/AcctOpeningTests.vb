@@ -21,7 +21,7 @@ Public Class AcctOpeningTests
     End Function
 
     Private Function Nominees(ByVal intCount As Integer, ByVal strReln As String, ByVal strDOB As String) As String
-        Return Grid(Enumerable.Repeat(Tbl("Row", "NominID=C401", "NomReln=" & strReln, "NomAddr=Addr", "DOB_DEP_tApplntNomneeDetl=" & strDOB), intCount).ToArray())
+        Return Grid(Enumerable.Repeat(Tbl("Row", "NominID=C401", "NomReln=" & strReln, "NomAddr=Addr", "NomName=Rao <Jr>", "DOB_DEP_tApplntNomneeDetl=" & strDOB), intCount).ToArray())
     End Function
 
     <Fact>
@@ -53,13 +53,13 @@ Public Class AcctOpeningTests
         AssertAnswer(strMsgs, New BL_FDAcctCreation().FnCusIDValdn("s1", Req("N", Tbl("DEP_tDepAcctMst", "AccType=SINGLE", "AcctBrID=001", "CusID=" & strID))))
     End Sub
 
-    ' FnGuardIDValdn answers the messages alone, not the reply XML.
     <Theory>
     <InlineData("002", "")>
     <InlineData("001", "V002")>
     Sub GuardianIsACustomerOfHisBranch(ByVal strBr As String, ByVal strMsgs As String)
         Dim r = New BL_FDAcctCreation().FnGuardIDValdn("s1", Req("N", Tbl("DEP_tAcctGuardLnk", "GuardBrID=" & strBr, "GuardID_DEP_tAcctGuardLnk=C404")))
-        AssertAnswer(strMsgs, {r(0), "<M>" & r(1) & "</M>"})
+        AssertAnswer(strMsgs, r)
+        Assert.Contains("<GuardBrID>" & strBr & "</GuardBrID>", r(1))
     End Sub
 
     ' The account checks by mode: existence for M (V015) and V (V017), frozen for M only.
@@ -97,6 +97,7 @@ Public Class AcctOpeningTests
     <InlineData("DDCNo=", "S4FD", "V001")>
     <InlineData("DDCNo=D402", "S4FD", "V002")>
     <InlineData("prdID=RD4;DDCNo=D499", "S4RD", "")>
+    <InlineData("IntDev=;IntDevPerc=", "S4FD", "")>
     <InlineData("IntDevPerc=2.5", "S4FD", "V007")>
     <InlineData("IntDev=LT;IntDevPerc=1.5", "S4FD", "V007")>
     <InlineData("prdID=RD4;IntDevPerc=9", "S4RD", "")>

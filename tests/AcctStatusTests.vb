@@ -41,6 +41,21 @@ Public Class AcctStatusTests
         Assert.Equal("<MESSAGE ID=""V002"" TYPE=""VALIDATION"">" & strText & "</MESSAGE>", r(1))
     End Sub
 
+    ' One screen instance serves call after call: a pass after a failure carries no old message.
+    <Fact>
+    Sub StatusChangeAfterAFailureCarriesNoOldMessage()
+        Dim objBL As New BL_ChgAcctStat With {.ScrXmlSchema = ""}
+        objBL.FnRecValdtn("s1", Req("N", Tbl("DEP_tDepAcctMst", "BrID=999", "PrdID=RD6", "AcctID=6001")), "CLRK")
+        Dim r = objBL.FnRecValdtn("s1", Req("N", Tbl("DEP_tDepAcctMst", "BrID=001", "PrdID=RD6", "AcctID=6001")), "CLRK")
+        Assert.Equal({"-1", ""}, {r(0), Msgs("<R>" & r(1) & "</R>")})
+    End Sub
+
+    ' A request without the account table is an error for the caller, not an empty answer.
+    <Fact>
+    Sub StatusChangeOfABrokenRequestIsAnError()
+        Assert.ThrowsAny(Of Exception)(Function() New BL_ChgAcctStat().FnRecValdtn("s1", Req("N"), "CLRK"))
+    End Sub
+
     ' A change needs an authorised account that is not closed; viewing takes any account.
     <Theory>
     <InlineData("6002", "N", "0")>

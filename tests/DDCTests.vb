@@ -94,6 +94,17 @@ Public Class DDCTests
         AssertAnswer("V023", New BL_DDCEnty().FnRecordValdtion("s1", Entry("N", "C704", "7101", "16/12/2026", "", "L")))
     End Sub
 
+    ' One screen instance serves call after call: a failed key check or a duplicate found does
+    ' not fail the next, valid, upload.
+    <Fact>
+    Sub AnEarlierFailureDoesNotStay()
+        Dim objPost As New BL_DDCPosting, objUp As New BL_DDCUpLoad
+        AssertAnswer("V025", objPost.FnKeyvaldtn("s1", Upload("001", "7002")))
+        AssertAnswer("", objPost.FnKeyvaldtn("s1", Upload("001", "7001")))
+        AssertAnswer("V017", objUp.FnChkExists("s1", Upload("001", "7001", "1")))
+        AssertAnswer("", objUp.FnKeyvaldtn("s1", Upload("001", "7001")))
+    End Sub
+
     ' The text file screen checks only under tag E, and skips an empty card number.
     <Theory>
     <InlineData("E", "001", "", "")>

@@ -29,4 +29,20 @@ Public Class PDCTests
         Assert.Equal(strMsgs, Msgs("<R>" & r(1) & "</R>"))
     End Sub
 
+    ' One screen instance serves call after call: an earlier failure does not stay.
+    <Fact>
+    Sub AnEarlierFailureDoesNotStay()
+        Dim objBL As New BL_PDC_IssueScreen
+        Dim strCtl As String = Tbl("TBLCONTROL", "OprBrId=001")
+        objBL.FnRecValdtn("s1", Req("N", Tbl("SAM_tPDC", "BrID=003", "PrdId=FD9", "AcctID=9301"), strCtl))
+        Dim r = objBL.FnRecValdtn("s1", Req("N", Tbl("SAM_tPDC", "BrID=001", "PrdId=FD9", "AcctID=9002"), strCtl))
+        Assert.Equal({"-1", ""}, {r(0), Msgs("<R>" & r(1) & "</R>")})
+    End Sub
+
+    ' A request without its tables is an error for the caller, not an empty answer.
+    <Fact>
+    Sub ABrokenRequestIsAnError()
+        Assert.ThrowsAny(Of Exception)(Function() New BL_PDC_IssueScreen().FnRecValdtn("s1", Req("N")))
+    End Sub
+
 End Class

@@ -27,7 +27,7 @@ Public Class RateTests
         End Select
     End Function
 
-    ' These screens answer bare MESSAGE elements (or Nothing), so they are wrapped before reading.
+    ' These screens answer bare MESSAGE elements, so they are wrapped before reading.
     Private Function Ids(ByVal r() As String) As String
         Return Msgs("<R>" & r(1) & "</R>")
     End Function
@@ -104,6 +104,7 @@ Public Class RateTests
     <Theory>
     <InlineData("IR", "N", "XX9", "", "0", "V025 V017")>
     <InlineData("IR", "NC", "XX9", "", "0", "V025")>
+    <InlineData("FRW", "MC", "XX9", "", "0", "V025")>
     <InlineData("SPL", "N", "XX9", "", "0", "V025 V017")>
     <InlineData("SPL", "N", "FD9", "SR99", "0", "V025 V017")>
     <InlineData("CHG", "NC", "XX9", "CH99", "0", "V025 V025")>
@@ -113,6 +114,15 @@ Public Class RateTests
         Dim r = Run(strScreen, strTag, strPrd, strOther)
         Assert.Equal(strStatus, r(0))
         Assert.Equal(strMsgs, Ids(r))
+    End Sub
+
+    ' A request the screen can't be checked on is an error for the caller, not an empty answer.
+    <Fact>
+    Sub ABrokenRequestIsAnError()
+        Assert.ThrowsAny(Of Exception)(Function() New BL_IntRateDetail().FnRecValdtn("s1", Req("NC")))
+        Assert.ThrowsAny(Of Exception)(Function() New BL_FRWIntRateDetail().FnRecValdtn("s1", Req("NC")))
+        Assert.ThrowsAny(Of Exception)(Function() New BL_SplRateDetl().FnRecValdtn("s1", Req("N")))
+        Assert.ThrowsAny(Of Exception)(Function() New BL_ProdCharges().FnRecValdtn("s1", Req("NC")))
     End Sub
 
 End Class

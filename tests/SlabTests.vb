@@ -43,9 +43,11 @@ Public Class SlabTests
         Check(New BL_SlabInfo().FnKeyFiledValdtion("s1", Slab("M", "Amount", "1", "2", "899")), "V002")
     End Sub
 
-    ' Each unit's lower bound must be below its upper bound.
+    ' The lower bound must be below the upper bound: a duration by years, then months, then days.
     <Theory>
-    <InlineData("Duration", "0/0/0", "0/0/0", "V008 V008 V008", "show duration")>
+    <InlineData("Duration", "0/0/0", "0/0/0", "V008", "show duration")>
+    <InlineData("Duration", "1/0/0", "2/0/0", "", "")>
+    <InlineData("Amount", "10.2", "10.4", "", "")>
     <InlineData("Amount", "500", "500", "V008", "Show Amount")>
     <InlineData("Percentage", "20", "10", "V008", "Show percentage")>
     Sub SlabBoundsInOrder(ByVal strType As String, ByVal strLow As String, ByVal strHigh As String, ByVal strMsgs As String, ByVal strTask As String)
@@ -63,6 +65,8 @@ Public Class SlabTests
     <InlineData("M", "Amount", "8800", "8899", "V026", "")>
     <InlineData("NC", "Percentage", "5", "8", "V026", "Show percentage")>
     <InlineData("M", "Amount", "-5", "100", "V004", "Show Amount")>
+    <InlineData("M", "Amount", "3000000000", "4000000000", "", "")>
+    <InlineData("M", "Percentage", "8.4", "17.6", "", "")>
     <InlineData("M", "Percentage", "90", "120", "V006", "Show percentage")>
     Sub RecordRulesOfBothMethods(ByVal strOp As String, ByVal strType As String, ByVal strLow As String, ByVal strHigh As String, ByVal strMsgs As String, ByVal strTask As String)
         Check(New BL_SlabInfo().FnRecordValdtion("s1", Slab(strOp, strType, strLow, strHigh)), strMsgs, strTask)

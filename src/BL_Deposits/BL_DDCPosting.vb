@@ -18,6 +18,7 @@ Public Class BL_DDCPosting
     Public Function FnChkExists(ByVal strUniqueid As String, ByVal strxml As String) As String()
         Try
             objxml.FuncGetXMLString(strxml, colnEntVar, ds, strerrmsg, _ScrXmlSchema)
+            strlang = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evUsrBrwLang")
             Dim strBrID As String = ds.Tables("Dep_tDDCUpLoad").Rows(0).Item("BrID")
             Dim strDDC As String = ds.Tables("Dep_tDDCUpLoad").Rows(0).Item("DDCID")
             Dim StrPostData As String = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evBusnsDt")
@@ -46,6 +47,7 @@ Public Class BL_DDCPosting
     Public Function FnKeyvaldtn(ByVal struniqueid As String, ByVal strxml As String) As String()
         Try
             objxml.FuncGetXMLString(strxml, colnEntVar, ds, strerrmsg, _ScrXmlSchema)
+            StrRet(0) = "-1"
             StrScreen = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evMnuId")
             strcrtdby = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evUsrId")
             strcrtddt = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evLogDt")

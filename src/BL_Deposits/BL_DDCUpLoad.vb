@@ -22,8 +22,8 @@ Public Class BL_DDCUpLoad
     Private _ScrXmlSchema, _ScrXmlCaption As String
 
     ''' <summary>
-    ''' These fields belong to the instance, not to a call. Both functions share them, and values
-    ''' such as StrRet(0) carry over from one call to the next on the same instance.
+    ''' These fields belong to the instance, not to a call. Both functions share them; each
+    ''' function sets StrRet(0) afresh.
     ''' </summary>
     Dim colnEntVar() As Microsoft.VisualBasic.Collection
     Dim ds As New DataSet
@@ -37,15 +37,15 @@ Public Class BL_DDCUpLoad
             iddcid = ds.Tables("Dep_tDDCUpLoad").Rows(0).Item("DDCID")
             ' The business date comes from the entity values, not from the upload row.
             idate = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evBusnsDt")
+            strlang = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evUsrBrwLang")
             islno = ds.Tables("Dep_tDDCUpLoad").Rows(0).Item("SLNo")
             ' A "0" from the lookup means an upload with this branch, card, serial number and
             ' business date already exists.
             StrLclRet = objDAL.Fn_schkExists(strUniqueid, ibrid, iddcid, islno, idate)
             If StrLclRet(0) = "0" Then
                 StrLclRet(0) = "0"
-                ' strlang is set only in FnKeyvaldtn, so here it holds whatever the last call on
-                ' this instance left. V017 is sent as a PROCESS message, unlike the VALIDATION
-                ' messages of key validation.
+                ' V017 is sent as a PROCESS message, unlike the VALIDATION messages of key
+                ' validation.
                 strerrmsg = objxml.FuncAppendMessage(strerrmsg, "V017", "PROCESS", ObjTTdll.FNReadResource("V017", strlang, "MSG"), "")
                 StrLclRet(1) = strerrmsg : StrLclRet(1) = objxml.FuncSetXMLString(colnEntVar, ds, strerrmsg)
             End If
@@ -66,6 +66,7 @@ Public Class BL_DDCUpLoad
     Public Function FnKeyvaldtn(ByVal struniqueid As String, ByVal strxml As String) As String()
         Try
             objxml.FuncGetXMLString(strxml, colnEntVar, ds, strerrmsg, _ScrXmlSchema)
+            StrRet(0) = "-1"
             StrScreen = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evMnuId")
             strcrtdby = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evUsrId")
             strcrtddt = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evLogDt")

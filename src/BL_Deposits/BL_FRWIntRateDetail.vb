@@ -66,10 +66,15 @@ Public Class BL_FRWIntRateDetail
 
             struniqueid = strusrid & strMnuID & strCrtdDt
             StrRet = objdal.FnChkPrID(strunqid, PrdID)
-            ' On failure, the data layer's whole result array replaces StrLclRet. strretval stays
-            ' "-1", so the final status is decided by the slab checks and que.
+            ' On failure, the data layer's whole result array replaces StrLclRet, V025 names the
+            ' reference, and strretval "0" then forces a final status of "0".
             If Not StrRet(0) = "1" Then
                 StrLclRet = StrRet
+                StrMsgParam = WELNONOFRW.FRW.TTXMLMessage.clsXMLMessage.FnReadCaption(ScrXmlCaption, "Ref_tFRWPrdIRHdr", "RefID")
+                str = WELNONOFRW.FRW.TTXMLMessage.clsXMLMessage.FnAssgnMsgParam(StrMsgParam, objthedll.FNReadResource("V025", strLang, "MSG"))
+                strerrmsg = objXMLMsg.FuncAppendMessage(strerrmsg, "V025", "VALIDATION", str, "")
+                StrLclRet(1) = strerrmsg
+                strretval = "0"
             End If
             If strOperTag = "NC" Or strOperTag = "MC" Then
                 ' The slab check is skipped only when both status elements are "0" or both are
@@ -206,7 +211,7 @@ Public Class BL_FRWIntRateDetail
             End If
             Return StrLclRet
         Catch ex As Exception
-            Dim strerror As String = Err.Description
+            Throw
         End Try
     End Function
     Public Property ScrXmlSchema() As String

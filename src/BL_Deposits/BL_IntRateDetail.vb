@@ -214,7 +214,7 @@ Public Class BL_IntRateDetail
             End If
             Return StrLclRet
         Catch ex As Exception
-            Dim strerror As String = Err.Description
+            Throw
         End Try
     End Function
     Public Property ScrXmlSchema() As String

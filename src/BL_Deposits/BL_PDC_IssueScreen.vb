@@ -41,6 +41,8 @@ Namespace BL_Deposits
                 dsOM = New DataSet
                 '-------------------------------------------XMLStarts-----------------------------------------
                 objXMLMsg.FuncGetXMLString(XMLmsg, ColnEntVar, dsOM, strerrmsg, _ScrXmlSchema)
+                LangCulture = objWELNONOGEN.FnRtnEntColValue(ColnEntVar, "evUsrBrwLang")
+                strretval = "-1" : StrRet(1) = strerrmsg
 
                 ' Needs a SAM_tPDC table with at least one row. An empty value skips the check for
                 ' that field.
@@ -140,7 +142,7 @@ Namespace BL_Deposits
                 Return StrRet
 
             Catch ex As Exception
-                Dim strEX As String = Err.Description
+                Throw
             End Try
         End Function
 

@@ -187,8 +187,7 @@ Public Class BL_ProdCharges
             End If
             Return StrLclRet
         Catch ex As Exception
-            ' After an exception no Return runs, so the caller receives Nothing.
-            Dim strMsg As String = Err.Description
+            Throw
         End Try
     End Function
     ''' <summary>

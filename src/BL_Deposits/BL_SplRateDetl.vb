@@ -123,9 +123,7 @@ Public Class BL_SplRateDetl
 
             Return StrRet
         Catch ex As Exception
-            ' Any exception, such as an empty first table, ends here, and the function then
-            ' returns Nothing instead of an array.
-            Dim strExcpMsg As String = Err.Description
+            Throw
         End Try
     End Function
     ''' <summary>

@@ -82,6 +82,7 @@ Public Class BL_Authorisedetails
             ' Fills colResult with the envelope values and objds with the screen tables. Every
             ' later FnRtnEntColValue call and objds read depends on this running first.
             objxml.FuncGetXMLString(strxml, colResult, objds, strerrmsg, _ScrXmlSchema)
+            strretval = "-1"
 
             strMenuID = objWELNONOGEN.FnRtnEntColValue(colResult, "evMnuId")
             strscreen = objWELNONOGEN.FnRtnEntColValue(colResult, "evScrId")
@@ -250,6 +251,7 @@ Public Class BL_Authorisedetails
             Dim intRowCnt, intRowCount As Integer
 
             objxml.FuncGetXMLString(strxml, colResult, objds, strerrmsg, _ScrXmlSchema)
+            strretval = "-1"
 
             stroprtn = objWELNONOGEN.FnRtnEntColValue(colResult, "evOprtnTag")
             strMnuID = objWELNONOGEN.FnRtnEntColValue(colResult, "evMnuId")
@@ -292,9 +294,9 @@ Public Class BL_Authorisedetails
 
             End If
 
-            ' Turns escaped markup, including double-escaped forms, back into raw characters. For
-            ' example, "&amp;lt;Row&amp;gt;&amp;#xD;&amp;#xA;" becomes "<Row>".
-            strDSValues = Replace(Replace(Replace(Replace(Replace(objttdev.FnDSToXML(objds), "&lt;", "<"), "&gt;", ">"), "&amp;quot;", """"), "&amp;lt;", "<"), "&amp;gt;&amp;#xD;&amp;#xA;", ">")
+            ' The grid goes to the data layer as FnDSToXML writes it, so text in a cell stays
+            ' escaped and is read back as text.
+            strDSValues = objttdev.FnDSToXML(objds)
 
             ' "0" means at least one entry failed. Element (1) then holds XML with one row per
             ' failure, with CTRL, ERRORNO and VALUE columns.

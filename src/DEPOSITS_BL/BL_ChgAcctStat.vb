@@ -116,12 +116,12 @@ Public Class BL_ChgAcctStat
 
             End If
 
+            StrRet(1) = strerrmsg
             StrRet(0) = "-1"
             FnRecValdtn = StrRet
 
         Catch ex As Exception
-            Dim strErrDesc As String = Err.Description
-            Exit Function
+            Throw
         End Try
         Exit Function
     End Function

@@ -64,6 +64,7 @@ Namespace DEPOSITS_BL
                 ' Tables(0).Rows(0) below assumes at least one row; a missing table or row raises
                 ' an exception, which the Catch rethrows.
                 objxml.FuncGetXMLString(strxml, colResult, objDSCust, strerrmsg, Me._ScrXmlSchema)
+                strretval = "-1"
                 strMenuID = objWELNONOGEN.FnRtnEntColValue(colResult, "evMnuId")
 
                 strscreen = objWELNONOGEN.FnRtnEntColValue(colResult, "evScrId")
@@ -291,6 +292,7 @@ Namespace DEPOSITS_BL
                 Dim intColnLoop As Integer
 
                 objxml.FuncGetXMLString(strxml, colResult, objds, strerrmsg, Me._ScrXmlSchema)
+                strretval = "-1"
                 strMnuID = objWELNONOGEN.FnRtnEntColValue(colResult, "evOprtnTag")
                 strlang = objWELNONOGEN.FnRtnEntColValue(colResult, "evUsrBrwLang")
                 StrtblNm = "DEP_tDepJointHldrDetl"
@@ -326,12 +328,9 @@ Namespace DEPOSITS_BL
                 ' From here objds holds the grid copy, so the XML returned at the end carries the
                 ' grid rows rather than the screen row read above.
                 objds = DSGridResult.Copy
+                ' FnChkCusID receives the grid as FnDSToXML writes it, so text in a cell stays
+                ' escaped and is read back as text.
                 strkeyvalue = objttdev.FnDSToXML(objds)
-                ' Undoes entity escaping left in the serialised grid so FnChkCusID receives
-                ' markup. For example, "&lt;Row&gt;" becomes "<Row>", "&amp;quot;" becomes a
-                ' double quote, and an escaped ">" followed by an escaped line break collapses to
-                ' a plain ">".
-                strkeyvalue = Replace(Replace(Replace(Replace(Replace(strkeyvalue, "&lt;", "<"), "&gt;", ">"), "&amp;quot;", Chr(34)), "&amp;lt;", "<"), "&amp;gt;&amp;#xD;&amp;#xA;", ">")
 
                 strretarr = objdal.FnChkCusID(struniqueid, strkeyvalue)
                 If strretarr(0) = "0" Then

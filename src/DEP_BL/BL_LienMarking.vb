@@ -160,6 +160,7 @@ Namespace DEP_BL
                         StrRet(1) = StrLclRet(1)
                         IntResult = 1
                     Else
+                        StrRet(1) = StrErrMsg
                         IntResult = "-1"
                     End If
                 Else
@@ -214,11 +215,9 @@ Namespace DEP_BL
 
                 dsCollCodeDetl = objthedll.FnXMLToDS(GrdCollXml, "")
                 Dim strGrd As String
-                ' The nested Replace calls run innermost first. Single-escaped &lt; and &gt; are
-                ' decoded before the double-escaped quote, the double-escaped &lt;, and a
-                ' double-escaped &gt; followed by an encoded CR LF. This way the data layer
-                ' receives the grid as markup rather than escaped text.
-                strGrd = Replace(Replace(Replace(Replace(Replace(objthedll.FnDSToXML(dsCollCodeDetl), "&lt;", "<"), "&gt;", ">"), "&amp;quot;", """"), "&amp;lt;", "<"), "&amp;gt;&amp;#xD;&amp;#xA;", ">")
+                ' The data layer receives the grid as FnDSToXML writes it, so text in a cell
+                ' stays escaped and is read back as text.
+                strGrd = objthedll.FnDSToXML(dsCollCodeDetl)
 
                 StrRet = objDAL.FNchkLienDetails(strunqid, strGrd, strgroupid)
 
