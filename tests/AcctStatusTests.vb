@@ -4,8 +4,9 @@ Public Class AcctStatusTests
 
     Private Const Captions As String = "<CAPTIONS><DEP_tDepAcctMst><BrID>Branch</BrID><PrdID>Product</PrdID><AcctID>Account</AcctID></DEP_tDepAcctMst></CAPTIONS>"
 
-    Private Function ChgStat(ByVal strBr As String, ByVal strPrd As String, ByVal strAcct As String, Optional ByVal strTag As String = "N", Optional ByVal strRole As String = "CLRK") As String()
-        Dim objBL As New BL_ChgAcctStat With {.ScrXmlSchema = "", .ScrXmlCaption = Captions}
+    Private Function ChgStat(ByVal strBr As String, ByVal strPrd As String, ByVal strAcct As String, Optional ByVal strTag As String = "N", Optional ByVal strRole As String = "CLRK",
+                             Optional ByVal objBL As BL_ChgAcctStat = Nothing) As String()
+        If objBL Is Nothing Then objBL = New BL_ChgAcctStat With {.ScrXmlSchema = "", .ScrXmlCaption = Captions}
         Dim strReq As String = Req(strTag, Tbl("DEP_tDepAcctMst", "BrID=" & strBr, "PrdID=" & strPrd, "AcctID=" & strAcct, "AcctStatus=F"))
         Return objBL.FnRecValdtn("s1", strReq.Replace(">CLRK<", ">" & strRole & "<"), "CLRK")
     End Function
@@ -44,9 +45,9 @@ Public Class AcctStatusTests
     ' One screen instance serves call after call: a pass after a failure carries no old message.
     <Fact>
     Sub StatusChangeAfterAFailureCarriesNoOldMessage()
-        Dim objBL As New BL_ChgAcctStat With {.ScrXmlSchema = ""}
-        objBL.FnRecValdtn("s1", Req("N", Tbl("DEP_tDepAcctMst", "BrID=999", "PrdID=RD6", "AcctID=6001")), "CLRK")
-        Dim r = objBL.FnRecValdtn("s1", Req("N", Tbl("DEP_tDepAcctMst", "BrID=001", "PrdID=RD6", "AcctID=6001")), "CLRK")
+        Dim objBL As New BL_ChgAcctStat With {.ScrXmlSchema = "", .ScrXmlCaption = Captions}
+        ChgStat("999", "RD6", "6001", objBL:=objBL)
+        Dim r = ChgStat("001", "RD6", "6001", objBL:=objBL)
         Assert.Equal({"-1", ""}, {r(0), Msgs("<R>" & r(1) & "</R>")})
     End Sub
 

@@ -2,8 +2,8 @@ Imports WELNONO.BL_DEPOSITS
 
 Public Class PDCTests
 
-    Private Function Run(ByVal strBr As String, ByVal strPrd As String, ByVal strAcct As String) As String()
-        Return New BL_PDC_IssueScreen().FnRecValdtn("s1", Req("N", Tbl("SAM_tPDC", "BrID=" & strBr, "PrdId=" & strPrd, "AcctID=" & strAcct), Tbl("TBLCONTROL", "OprBrId=001")))
+    Private Function Run(ByVal strBr As String, ByVal strPrd As String, ByVal strAcct As String, Optional ByVal objBL As BL_PDC_IssueScreen = Nothing) As String()
+        Return If(objBL, New BL_PDC_IssueScreen()).FnRecValdtn("s1", Req("N", Tbl("SAM_tPDC", "BrID=" & strBr, "PrdId=" & strPrd, "AcctID=" & strAcct), Tbl("TBLCONTROL", "OprBrId=001")))
     End Function
 
     <Fact>
@@ -33,9 +33,8 @@ Public Class PDCTests
     <Fact>
     Sub AnEarlierFailureDoesNotStay()
         Dim objBL As New BL_PDC_IssueScreen
-        Dim strCtl As String = Tbl("TBLCONTROL", "OprBrId=001")
-        objBL.FnRecValdtn("s1", Req("N", Tbl("SAM_tPDC", "BrID=003", "PrdId=FD9", "AcctID=9301"), strCtl))
-        Dim r = objBL.FnRecValdtn("s1", Req("N", Tbl("SAM_tPDC", "BrID=001", "PrdId=FD9", "AcctID=9002"), strCtl))
+        Run("003", "FD9", "9301", objBL)
+        Dim r = Run("001", "FD9", "9002", objBL)
         Assert.Equal({"-1", ""}, {r(0), Msgs("<R>" & r(1) & "</R>")})
     End Sub
 
