@@ -36,7 +36,7 @@ Public Class BL_FRWIntRateDetail
             IntResult = -1
             StrLclRet(0) = "-1"
             strretval = "-1"
-            Dim que As Integer
+            Dim intretval As Integer
             dsOM = New DataSet
             objXMLMsg.FuncGetXMLString(XMLmsg, ColnEntVar, dsOM, strerrmsg, _ScrXmlSchema)
 
@@ -165,10 +165,10 @@ Public Class BL_FRWIntRateDetail
 
                 dsRO = objthedll.FnXMLToDS(StrRet(1))
                 StrRet(0) = dsRO.Tables(0).Rows(0)("msg")
-                ' msg "-1" gives que -1 with V017. "0" gives que 0 with V004 and the stored
-                ' effective date. Any other value gives que 1 with V023.
+                ' msg "-1" gives intretval -1 with V017. "0" gives intretval 0 with V004 and the stored
+                ' effective date. Any other value gives intretval 1 with V023.
                 If StrRet(0) = "-1" Then
-                    que = CInt("-1")
+                    intretval = -1
                     strerrmsg = objXMLMsg.FuncAppendMessage(strerrmsg, "V017", "VALIDATION", objthedll.FNReadResource("V017", strLang, "MSG"), "")
                     StrLclRet(1) = strerrmsg
                 ElseIf StrRet(0) = "0" Then
@@ -179,7 +179,7 @@ Public Class BL_FRWIntRateDetail
                     strerrmsg = objXMLMsg.FuncAppendMessage(strerrmsg, "V004", "PROCESS", StrMsgParam + " : " + dsRO.Tables(0).Rows(0)("EffDate"), "")
                     StrLclRet(0) = "0"
                     StrLclRet(1) = strerrmsg
-                    que = CInt("0")
+                    intretval = 0
                 Else
                     StrMsgParam = "RECORD"
                     strerrmsg1 = objthedll.FNReadResource("V023", strLang, "MSG")
@@ -187,24 +187,24 @@ Public Class BL_FRWIntRateDetail
                     strerrmsg = objXMLMsg.FuncAppendMessage(strerrmsg, "V023", "VALIDATION", str, "")
                     StrLclRet(1) = strerrmsg
                     StrLclRet(0) = "0"
-                    que = CInt("1")
+                    intretval = 1
                 End If
             End If
 
-            ' NC and MC skip the key check, so their que is fixed here. NC behaves like msg "-1"
+            ' NC and MC skip the key check, so their intretval is fixed here. NC behaves like msg "-1"
             ' and MC like any other msg value.
             If strOperTag = "NC" Then
-                que = CInt("-1")
+                intretval = -1
             End If
             If strOperTag = "MC" Then
-                que = CInt("1")
+                intretval = 1
             End If
 
-            ' Status is "-1" when strretval is still "-1" and que is -1. It is "1" for the same
-            ' case with que 1, and "0" otherwise. Example: a clean MC returns "1".
-            If strretval = "-1" And que = -1 Then
+            ' Status is "-1" when strretval is still "-1" and intretval is -1. It is "1" for the same
+            ' case with intretval 1, and "0" otherwise. Example: a clean MC returns "1".
+            If strretval = "-1" And intretval = -1 Then
                 StrLclRet(0) = "-1"
-            ElseIf strretval = "-1" And que = 1 Then
+            ElseIf strretval = "-1" And intretval = 1 Then
                 StrLclRet(0) = "1"
             Else
                 StrLclRet(0) = "0"

@@ -142,16 +142,16 @@ Public Class BL_Authorisedetails
             If CDbl(strvalresult(0)) = 1 Then
                 intretval = 1
             Else
-                intretval = CInt("-1")
+                intretval = -1
 
             End If
 
 
             ' For example, if the account check failed, strretval is "0" and the status is "0",
             ' even when FnChkRecords returned 1.
-            If intretval = CDbl("-1") And strretval = "-1" Then
+            If intretval = -1 And strretval = "-1" Then
                 strvalresult(0) = "-1"
-            ElseIf intretval = CDbl("1") And strretval = "-1" Then
+            ElseIf intretval = 1 And strretval = "-1" Then
                 strvalresult(0) = "1"
             Else
                 strvalresult(0) = "0"
@@ -328,12 +328,12 @@ Public Class BL_Authorisedetails
                 AuthRes(1) = arrStr(1)
                 intretval = 1
             Else
-                intretval = CInt("-1")
+                intretval = -1
             End If
 
-            If intretval = CDbl("-1") And strretval = "-1" Then
+            If intretval = -1 And strretval = "-1" Then
                 AuthRes(0) = "-1"
-            ElseIf intretval = CDbl("1") And strretval = "-1" Then
+            ElseIf intretval = 1 And strretval = "-1" Then
                 AuthRes(0) = "1"
             Else
                 AuthRes(0) = "0"
