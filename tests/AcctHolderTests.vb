@@ -1,7 +1,7 @@
 Imports WELNONO.DEPOSITS_BL
 Imports WELNONO.DEP_BL
 
-' Signatories, joint holders and liens, on the accounts of TestData.sql's issue 5 block.
+' Signatories, joint holders and liens, on TestData.sql's accounts 5001-5004.
 Public Class AcctHolderTests
 
     Private Const Auth As String = "DEP_tAuthoriseDetl", Jnt As String = "DEP_tDepJointHldrDetl", Lien As String = "SAM_tLienRefDet"
